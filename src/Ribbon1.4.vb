@@ -1,0 +1,526 @@
+Option Strict Off
+Imports Microsoft.Office.Tools.Ribbon
+Imports Microsoft.Office.Interop
+Imports Microsoft.Office.Interop.Excel
+
+Partial Public Class Ribbon1
+
+    Inherits RibbonBase
+
+    Private Sub CompEnt8_Mat()
+
+        Dim i, j, j1, j4, k As Integer
+        Dim iGy, iLineCount, iLineMax, iEntMax, i1, i1Mat As Integer
+        Dim SandKeyMat As String
+        Dim LookMeto As String
+        Dim Sh1 As Excel.Worksheet
+        Dim SS As System.IO.StreamReader
+        Dim SW As System.IO.StreamWriter
+        Dim sIn() As String
+        Dim A_Addr() As String
+        Dim LineCountAddr() As Integer
+        Dim LineEndAddr() As Integer
+        Dim MatLineOut(10) As String
+        Dim B_Matarray(,) As String
+        Dim iRow As Integer
+
+        iRow = 1000
+        ReDim B_Matarray(11, 1000)
+        iLineMax = 100000 : iEntMax = 10000
+        ReDim sIn(0 To 100000)
+        ReDim A_Addr(0 To 100000)
+        ReDim LineCountAddr(0 To 10000)
+        ReDim LineEndAddr(0 To 10000)
+
+        Sh1 = Globals.ThisWorkbook.Application.ActiveSheet 'ActiveSheet
+
+        ' SandKeyMat starts empty, so when no note qualifies, padded PL rows get an empty slot 7.
+        i1Mat = 0
+        SandKeyMat = ""
+        ' The reader takes its encoding from a byte order mark and otherwise uses UTF-8, and the
+        ' writer writes UTF-8.
+        SS = New System.IO.StreamReader(sWPath)
+        SW = New System.IO.StreamWriter(sAnsPath, False)
+        ' The file is read as pairs of lines, a group code and then its value. Everything up to
+        ' the ENTITIES section name is copied unchanged.
+        Do
+            Buff1 = SS.ReadLine
+            Buff2 = SS.ReadLine
+            SW.WriteLine(Buff1)
+            SW.WriteLine(Buff2)
+        Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
+        i1 = 0
+        ' Pairs are stored from index 1, and index 0 is never used. Both arrays grow together by
+        ' 10000 so they stay the same length.
+        Do
+            i1 = i1 + 1
+            If i1 > iLineMax Then
+                iLineMax = iLineMax + 10000
+                ReDim Preserve sIn(0 To iLineMax), A_Addr(0 To iLineMax)
+            End If
+            sIn(i1) = SS.ReadLine()
+            A_Addr(i1) = SS.ReadLine()
+        Loop Until sIn(i1) = "  0" And A_Addr(i1) = "ENDSEC"
+        iLineCount = 0
+        j1 = 1
+        Do
+            ' An entity runs from its group 0 pair to the pair just before the next group 0. The
+            ' last stored pair is the ENDSEC marker at i1, so the last entity ends at i1 - 1 and
+            ' the marker is never inside an entity.
+            For i = j1 + 1 To i1
+                If sIn(i) = "  0" Then
+                    j4 = i - 1
+                    Exit For
+                End If
+            Next
+            iLineCount = iLineCount + 1
+            If iLineCount > iEntMax Then
+                iEntMax = iEntMax + 1000
+                ReDim Preserve LineCountAddr(0 To iEntMax), LineEndAddr(0 To iEntMax)
+            End If
+            LineCountAddr(iLineCount) = j1
+            LineEndAddr(iLineCount) = j4
+            j1 = j4 + 1
+        Loop Until j1 >= i1
+        For i = 1 To iLineCount
+            j1 = LineCountAddr(i)
+            j4 = LineEndAddr(i)
+            If A_Addr(j1) = "TEXT" Or A_Addr(j1) = "MTEXT" Then
+                LookMeto = ""
+                ' Only TEXT and MTEXT entities are searched. Their group 1 and 3 values are joined
+                ' in file order before the keyword tests.
+                For k = j1 To j4
+                    If sIn(k) = "  3" Or sIn(k) = "  1" Then
+                        LookMeto = LookMeto & A_Addr(k)
+                    End If
+                Next
+                ' Each qualifying note overwrites SandKeyMat, so the grade from the last such note
+                ' in the file goes to every PL row written below. Within one note, SMA400AW wins
+                ' over SM400A, which wins over SS400.
+                If InStr(LookMeto, "特記") <> 0 AndAlso (InStr(LookMeto, "無") <> 0 Or InStr(LookMeto, "な") <> 0) AndAlso InStr(LookMeto, "材質") <> 0 Then
+                    If InStr(LookMeto, "SS400") <> 0 Then
+                        SandKeyMat = "SS400"
+                    End If
+                    If InStr(LookMeto, "SM400A") <> 0 Then
+                        SandKeyMat = "SM400A"
+                    End If
+                    If InStr(LookMeto, "SMA400AW") <> 0 Then
+                        SandKeyMat = "SMA400AW"
+                    End If
+                End If
+                ' iGy is the count of entries GetMat placed in MatLineOut(1..iGy). Zero means the
+                ' text entity is copied unchanged.
+                GetMat(LookMeto, iGy, MatLineOut)
+                If iGy = 0 Then
+                    For k = j1 To j4
+                        SW.WriteLine(sIn(k))
+                        SW.WriteLine(A_Addr(k))
+                    Next
+                Else
+                    For k = j1 To j4
+                        ' Group 62 is the colour number, and 256 makes the entity follow its
+                        ' layer's colour.
+                        If sIn(k) = " 62" Then
+                            A_Addr(k) = "   256"
+                        ElseIf sIn(k) = "  8" Then
+                            ' The entity moves to a layer named after its own plus IDXF, and the
+                            ' name is trimmed first to leave room for the suffix.
+                            TrimLayerName(A_Addr(k))
+                            A_Addr(k) += "IDXF"
+                        End If
+                        SW.WriteLine(sIn(k))
+                        SW.WriteLine(A_Addr(k))
+                    Next
+                    i1Mat = i1Mat + 1
+                    If i1Mat > iRow Then
+                        iRow = iRow + 100
+                        ' ReDim Preserve can only change the last dimension, so the row index of
+                        ' B_Matarray is the second subscript.
+                        ReDim Preserve B_Matarray(11, iRow)
+                    End If
+                    ' Slot 0 holds the entry count, stored as text and read back as a number
+                    ' below.
+                    B_Matarray(0, i1Mat) = iGy
+                    For j = 1 To iGy
+                        B_Matarray(j, i1Mat) = MatLineOut(j)
+                    Next
+                End If
+            Else
+                For k = j1 To j4
+                    SW.WriteLine(sIn(k))
+                    SW.WriteLine(A_Addr(k))
+                Next
+            End If
+        Next
+        ' The ENDSEC pair read into the arrays lies outside every entity range, so it is written
+        ' here.
+        SW.WriteLine("  0" + vbCrLf + "ENDSEC")
+        Do
+            Buff1 = SS.ReadLine()
+            Buff2 = SS.ReadLine()
+            SW.WriteLine(Buff1)
+            SW.WriteLine(Buff2)
+        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        SS.Close()
+        SW.Close()
+
+        For i = 1 To i1Mat
+            ' iRowMatOut is a field, so each call continues below the rows written by the one
+            ' before. Slot j goes to column 2 + j, starting at C.
+            iRowMatOut = iRowMatOut + 1
+            ' For PL rows, entries 2..iGy move to 3..iGy+1 and slot 2 is cleared. A row that is
+            ' still shorter than 7 is padded to 7, with the grade in slot 7, which lands in column
+            ' I. Example: iGy = 4 gives entries in slots 1, 3, 4 and 5, slot 6 empty and the grade
+            ' in slot 7. iGy + 1 must not exceed 11.
+            If B_Matarray(2, i) = "PL" Then
+                iGy = B_Matarray(0, i)
+                For j = 1 To iGy
+                    MatLineOut(j) = B_Matarray(j, i)
+                Next
+                For j = 3 To iGy + 1
+                    B_Matarray(j, i) = MatLineOut(j - 1)
+                Next
+                B_Matarray(0, i) = iGy + 1 : B_Matarray(2, i) = ""
+                If B_Matarray(0, i) < 7 Then
+                    B_Matarray(7, i) = SandKeyMat
+                    B_Matarray(0, i) = 7
+                End If
+            End If
+            For j = 1 To B_Matarray(0, i)
+                Sh1.Cells(iRowMatOut, 2 + j).Value = B_Matarray(j, i)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' This follows the same steps as CompEnt8_Mat, but the file is read and written as Shift_JIS
+    ''' and the line arrays start at 200000.
+    ''' </summary>
+    Private Sub CompEntJ_Mat() '全角
+
+        Dim i, j, j1, j4, k As Integer
+        Dim iGy, iLineCount, iLineMax, iEntMax, i1, i1Mat As Integer
+        Dim SandKeyMat As String
+        Dim LookMeto As String
+        Dim Sh1 As Excel.Worksheet
+        Dim SS As System.IO.StreamReader
+        Dim SW As System.IO.StreamWriter
+        Dim sIn() As String
+        Dim A_Addr() As String
+        Dim LineCountAddr() As Integer
+        Dim LineEndAddr() As Integer
+        Dim MatLineOut(10) As String
+        Dim B_Matarray(,) As String
+        Dim iRow As Integer
+
+        iRow = 1000
+        ReDim B_Matarray(11, 1000)
+        iLineMax = 200000 : iEntMax = 10000
+        ReDim sIn(200000)
+        ReDim A_Addr(200000)
+        ReDim LineCountAddr(10000)
+        ReDim LineEndAddr(10000)
+
+        Sh1 = Globals.ThisWorkbook.Application.ActiveSheet 'ActiveSheet
+
+        i1Mat = 0
+        SandKeyMat = ""
+        SS = New System.IO.StreamReader(sWPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        SW = New System.IO.StreamWriter(sAnsPath, False, System.Text.Encoding.GetEncoding("shift_jis"))
+        Do
+            Buff1 = SS.ReadLine
+            Buff2 = SS.ReadLine
+            SW.WriteLine(Buff1)
+            SW.WriteLine(Buff2)
+        Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
+        i1 = 0
+        Do
+            i1 = i1 + 1
+            If i1 > iLineMax Then
+                iLineMax = iLineMax + 10000
+                ReDim Preserve sIn(iLineMax), A_Addr(iLineMax)
+            End If
+            sIn(i1) = SS.ReadLine()
+            A_Addr(i1) = SS.ReadLine()
+        Loop Until sIn(i1) = "  0" And A_Addr(i1) = "ENDSEC"
+        iLineCount = 0
+        j1 = 1
+        Do
+            For i = j1 + 1 To i1
+                If sIn(i) = "  0" Then
+                    j4 = i - 1
+                    Exit For
+                End If
+            Next
+            iLineCount = iLineCount + 1
+            If iLineCount > iEntMax Then
+                iEntMax = iEntMax + 1000
+                ReDim Preserve LineCountAddr(iEntMax), LineEndAddr(iEntMax)
+            End If
+            LineCountAddr(iLineCount) = j1
+            LineEndAddr(iLineCount) = j4
+            j1 = j4 + 1
+        Loop Until j1 >= i1
+        For i = 1 To iLineCount
+            j1 = LineCountAddr(i)
+            j4 = LineEndAddr(i)
+            If A_Addr(j1) = "TEXT" Or A_Addr(j1) = "MTEXT" Then
+                LookMeto = ""
+                For k = j1 To j4
+                    If sIn(k) = "  3" Or sIn(k) = "  1" Then
+                        LookMeto = LookMeto & A_Addr(k)
+                    End If
+                Next
+                If InStr(LookMeto, "特記") <> 0 AndAlso (InStr(LookMeto, "無") <> 0 Or InStr(LookMeto, "な") <> 0) AndAlso InStr(LookMeto, "材質") <> 0 Then
+                    If InStr(LookMeto, "SS400") <> 0 Then
+                        SandKeyMat = "SS400"
+                    End If
+                    If InStr(LookMeto, "SM400A") <> 0 Then
+                        SandKeyMat = "SM400A"
+                    End If
+                    If InStr(LookMeto, "SMA400AW") <> 0 Then
+                        SandKeyMat = "SMA400AW"
+                    End If
+                End If
+                GetMat(LookMeto, iGy, MatLineOut)
+                If iGy = 0 Then
+                    For k = j1 To j4
+                        SW.WriteLine(sIn(k))
+                        SW.WriteLine(A_Addr(k))
+                    Next
+                Else
+                    For k = j1 To j4
+                        If sIn(k) = " 62" Then
+                            A_Addr(k) = "   256"
+                        ElseIf sIn(k) = "  8" Then
+                            TrimLayerName(A_Addr(k))
+                            A_Addr(k) += "IDXF"
+                        End If
+                        SW.WriteLine(sIn(k))
+                        SW.WriteLine(A_Addr(k))
+                    Next
+                    i1Mat = i1Mat + 1
+                    If i1Mat > iRow Then
+                        iRow = iRow + 100
+                        ReDim Preserve B_Matarray(11, iRow)
+                    End If
+                    B_Matarray(0, i1Mat) = iGy
+                    For j = 1 To iGy
+                        B_Matarray(j, i1Mat) = MatLineOut(j)
+                    Next
+                End If
+            Else
+                For k = j1 To j4
+                    SW.WriteLine(sIn(k))
+                    SW.WriteLine(A_Addr(k))
+                Next
+            End If
+        Next
+        SW.WriteLine("  0" + vbCrLf + "ENDSEC")
+        Do
+            Buff1 = SS.ReadLine()
+            Buff2 = SS.ReadLine()
+            SW.WriteLine(Buff1)
+            SW.WriteLine(Buff2)
+        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        SS.Close()
+        SW.Close()
+
+        For i = 1 To i1Mat
+            iRowMatOut = iRowMatOut + 1
+            If B_Matarray(2, i) = "PL" Then
+                iGy = B_Matarray(0, i)
+                For j = 1 To iGy
+                    MatLineOut(j) = B_Matarray(j, i)
+                Next
+                For j = 3 To iGy + 1
+                    B_Matarray(j, i) = MatLineOut(j - 1)
+                Next
+                B_Matarray(0, i) = iGy + 1 : B_Matarray(2, i) = ""
+                If B_Matarray(0, i) < 7 Then
+                    B_Matarray(7, i) = SandKeyMat
+                    B_Matarray(0, i) = 7
+                End If
+            End If
+            For j = 1 To B_Matarray(0, i)
+                Sh1.Cells(iRowMatOut, 2 + j).Value = B_Matarray(j, i)
+            Next
+        Next
+    End Sub
+
+
+    ''' <summary>
+    ''' Layer names of 31 or more characters (255 or more when ACADVER is not 1009) are cut to 27
+    ''' (or 251), so that the 4-character IDXF suffix added by the caller ends them at 31 (or 255).
+    ''' Example: a 40-character name under 1009 becomes 27 + 4 = 31.
+    ''' </summary>
+    Private Sub TrimLayerName(ByRef Bf2 As String)
+
+        If ACADVER = 1009 Then
+            If Len(Bf2) >= 31 Then
+                Bf2 = Left(Bf2, 27)
+            End If
+        Else
+            If Len(Bf2) >= 255 Then
+                Bf2 = Left(Bf2, 251)
+            End If
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Only ACADVER 1009, 1015, 1018, or 1021 and above are processed. Any other value adds to iErr
+    ''' and writes nothing. Values of 1021 and above use the reader's default encoding, and the rest
+    ''' use Shift_JIS.
+    ''' </summary>
+    Private Sub ChangeofColors(sColor As String)
+
+        Dim iWithinDEP As Integer
+
+        If ACADVER >= 1021 Then
+            Dim SR As System.IO.StreamReader
+            Dim SW As System.IO.StreamWriter
+
+            SR = New System.IO.StreamReader(sPath)
+            SW = New System.IO.StreamWriter(sWPath, False)
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  2" And Buff2 = "LAYER"
+
+            ' In the layer table, group 2 names the layer and iWithinDEP holds until the next
+            ' name, so the DEFPOINTS entry keeps its colour. The name test ignores case.
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                If Buff1 = "  2" And UCase(Buff2) = "DEFPOINTS" Then
+                    iWithinDEP = 1
+                End If
+                If Buff1 = "  2" And UCase(Buff2) <> "DEFPOINTS" Then
+                    iWithinDEP = 0
+                End If
+                ' Only non-negative colours are replaced, so a negative value, which marks a layer
+                ' as off, is kept. A non-numeric value reads as 0 and is replaced.
+                If iWithinDEP = 0 And Buff1 = " 62" Then
+                    If Val(Trim$(Buff2)) >= 0 Then
+                        Buff2 = sColor
+                    End If
+                End If
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  0" And Buff2 = "ENDTAB"
+
+            ' Sections between the layer table and ENTITIES, including block definitions, are
+            ' copied without recolouring.
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
+
+            ' Here group 8 gives the entity's layer, and the flag from the previous layer holds
+            ' until the next group 8 appears.
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                If Buff1 = "  8" And UCase(Buff2) = "DEFPOINTS" Then
+                    iWithinDEP = 1
+                End If
+                If Buff1 = "  8" And UCase(Buff2) <> "DEFPOINTS" Then
+                    iWithinDEP = 0
+                End If
+                If iWithinDEP = 0 And Buff1 = " 62" Then
+                    If Val(Trim$(Buff2)) >= 0 Then
+                        Buff2 = sColor
+                    End If
+                End If
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  0" And Buff2 = "ENDSEC"
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  0" And Buff2 = "EOF"
+
+            SR.Close()
+            SW.Close()
+        ElseIf ACADVER = 1018 Or ACADVER = 1015 Or ACADVER = 1009 Then
+            Dim SR As System.IO.StreamReader
+            Dim SW As System.IO.StreamWriter
+            SR = New System.IO.StreamReader(sPath, System.Text.Encoding.GetEncoding("shift_jis"))
+            SW = New System.IO.StreamWriter(sWPath, False, System.Text.Encoding.GetEncoding("shift_jis"))
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  2" And Buff2 = "LAYER"
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                If Buff1 = "  2" And UCase(Buff2) = "DEFPOINTS" Then
+                    iWithinDEP = 1
+                End If
+                If Buff1 = "  2" And UCase(Buff2) <> "DEFPOINTS" Then
+                    iWithinDEP = 0
+                End If
+                If iWithinDEP = 0 And Buff1 = " 62" Then
+                    If Val(Trim$(Buff2)) >= 0 Then
+                        Buff2 = sColor
+                    End If
+                End If
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  0" And Buff2 = "ENDTAB"
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                If Buff1 = "  8" And UCase(Buff2) = "DEFPOINTS" Then
+                    iWithinDEP = 1
+                End If
+                If Buff1 = "  8" And UCase(Buff2) <> "DEFPOINTS" Then
+                    iWithinDEP = 0
+                End If
+                If iWithinDEP = 0 And Buff1 = " 62" Then
+                    If Val(Trim$(Buff2)) >= 0 Then
+                        Buff2 = sColor
+                    End If
+                End If
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  0" And Buff2 = "ENDSEC"
+
+            Do
+                Buff1 = SR.ReadLine
+                Buff2 = SR.ReadLine
+                SW.WriteLine(Buff1)
+                SW.WriteLine(Buff2)
+            Loop Until Buff1 = "  0" And Buff2 = "EOF"
+
+            SR.Close()
+            SW.Close()
+        Else
+            iErr = iErr + 1
+            Exit Sub
+        End If
+
+    End Sub
+
+End Class

@@ -1,0 +1,20 @@
+<System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+<System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Tools.Office.ProgrammingModel.dll", "10.0.0.0")> _
+Friend NotInheritable Class ThisRibbonCollection
+    Inherits Microsoft.Office.Tools.Ribbon.RibbonCollectionBase
+
+    <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Friend ReadOnly Property Ribbon1() As Ribbon1
+        Get
+            ' Returns the Ribbon1 instance held by this collection.
+            Return Me.GetRibbon(Of Ribbon1)()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Built by Globals.Ribbons from the Excel factory's ribbon factory.
+    ''' </summary>
+    Friend Sub New(ByVal factory As Microsoft.Office.Tools.Ribbon.RibbonFactory)
+        MyBase.New(factory)
+    End Sub
+End Class
