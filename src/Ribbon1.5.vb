@@ -578,6 +578,9 @@ Partial Public Class Ribbon1
             StReplace(sText, "X", " ")
             StReplace(sText, "x", " ")
             StReplace(sText, "￡￡", "\")
+            ' Separators replaced at the end leave trailing spaces, which would end the last word
+            ' late or leave the words unset.
+            sText = Trim(sText)
             ' sText変数に代入し１文字ずつ解析
             Iz = Len(sText)
             If Iz = 0 Then Exit Sub

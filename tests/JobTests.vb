@@ -6,19 +6,20 @@ Public Class JobTests
         Dim line = Pairs(0, "LINE", 5, "20", 8, "WALL", 10, "0.0", 20, "0.0", 30, "0.0", 11, "10.0", 21, "0.0", 31, "0.0")
         File.WriteAllText(Path.Combine(dir, "A.DXF"), Dxf({"0", "WALL"}, line))
         File.WriteAllText(Path.Combine(dir, "B.DXF"), Dxf({"0", "WALL", "DOOR"}, line & Pairs(0, "CIRCLE", 5, "21", 8, "DOOR", 10, "1.0", 20, "1.0", 30, "0.0", 40, "2.0")))
-        Dim ws = Sheet("画層変換")
+        Dim ws = Blank("画層変換")
         ws.Cells(5, 2).Value = "WALL" : ws.Cells(5, 3).Value = "KABE"
         ws.Cells(6, 2).Value = "DOOR" : ws.Cells(6, 3).Value = "TOBIRA"
         ws.Cells(16, 2).Value = Path.Combine(dir, "A.DXF")
-        ws.Cells(17, 2).Value = Path.Combine(dir, "B.DXF")
-        ws.Cells(18, 2).Value = Path.Combine(dir, "C.DXF")
+        ws.Cells(17, 2).Value = Path.Combine(dir, "C.DXF")
+        ws.Cells(18, 2).Value = Path.Combine(dir, "B.DXF")
 
         Dim boxes = Run("画層変換")
 
         Assert.Empty(boxes)
         Assert.Equal(Path.Combine(dir, "A_ALay.DXF"), ws.Cells(16, 5).Value)
-        Assert.Equal(Path.Combine(dir, "B_ALay.DXF"), ws.Cells(17, 5).Value)
-        Assert.Equal("DXFファイルが見つかりません。", ws.Cells(18, 4).Value)
+        Assert.Equal("DXFファイルが見つかりません。", ws.Cells(17, 4).Value)
+        Assert.Equal(1, Errors)
+        Assert.Equal(Path.Combine(dir, "B_ALay.DXF"), ws.Cells(18, 5).Value)
         Dim b = File.ReadAllText(Path.Combine(dir, "B_ALay.DXF"))
         Assert.Contains(Pairs(2, "KABE"), b)
         Assert.Contains(Pairs(8, "TOBIRA"), b)
@@ -33,7 +34,7 @@ Public Class JobTests
                     Pairs(0, "LINE", 5, "22", 8, "NOTE", 10, "0.0", 20, "0.0", 30, "0.0", 11, "1.0", 21, "0.0", 31, "0.0")
         File.WriteAllText(Path.Combine(dir, "A.DXF"), Dxf({"0", "NOTE"}, texts))
         File.WriteAllText(Path.Combine(dir, "B.DXF"), Dxf({"0", "NOTE"}, Pairs(0, "TEXT", 5, "20", 8, "NOTE", 10, "0.0", 20, "0.0", 30, "0.0", 40, "2.5", 1, "H-300×150")))
-        Dim ws = Sheet("材料出力")
+        Dim ws = Blank("材料出力")
         ws.Cells(6, 3).Value = "PL" : ws.Cells(6, 4).Value = "H"
         ws.Cells(13, 3).Value = 0 : ws.Cells(13, 4).Value = 0 : ws.Cells(13, 5).Value = 255
         ws.Cells(17, 2).Value = Path.Combine(dir, "A.DXF")
@@ -64,7 +65,7 @@ Public Class JobTests
         File.WriteAllText(Path.Combine(dir, "OLD.DXF"), Dxf({"0", "WALL"}, line1 & line2))
         File.WriteAllText(Path.Combine(dir, "NEW.DXF"), Dxf({"0", "WALL"}, line1 & circle))
         File.WriteAllText(Path.Combine(dir, "SAME.DXF"), Dxf({"0", "WALL"}, line1 & line2))
-        Dim ws = Sheet("修正箇所")
+        Dim ws = Blank("修正箇所")
         ws.Cells(6, 3).Value = 255 : ws.Cells(6, 4).Value = 0 : ws.Cells(6, 5).Value = 0
         ws.Cells(7, 3).Value = 0 : ws.Cells(7, 4).Value = 0 : ws.Cells(7, 5).Value = 255
         ws.Cells(11, 2).Value = Path.Combine(dir, "NEW.DXF") : ws.Cells(11, 5).Value = Path.Combine(dir, "OLD.DXF")
@@ -95,7 +96,7 @@ Public Class JobTests
                    Pairs(0, "LINE", 5, "23", 8, "OTHER", 10, "0.0", 20, "0.0", 30, "0.0", 11, "1.0", 21, "0.0", 31, "0.0")
         File.WriteAllText(Path.Combine(dir, "A.DXF"), Dxf({"0", "PIPE", "OTHER"}, ents))
         File.WriteAllText(Path.Combine(dir, "B.DXF"), Dxf({"0", "PIPE"}, Pairs(0, "LINE", 5, "20", 8, "PIPE", 10, "0.0", 20, "0.0", 30, "0.0", 11, "0.0", 21, "7.0", 31, "0.0")))
-        Dim ws = Sheet("延長距離")
+        Dim ws = Blank("延長距離")
         ws.Cells(5, 2).Value = "PIPE"
         ws.Cells(5, 6).Value = 2.5
         ws.Cells(13, 3).Value = 0 : ws.Cells(13, 4).Value = 255 : ws.Cells(13, 5).Value = 0
@@ -135,7 +136,7 @@ Public Class JobTests
                    Pairs(0, "DIMENSION", 5, "22", 8, "DIM", 62, "1", 2, "*D3", 10, "0.0", 20, "0.0", 30, "0.0", 1, "", 70, "32")
         File.WriteAllText(Path.Combine(dir, "A.DXF"), Dxf({"0", "DIM"}, ents))
         File.WriteAllText(Path.Combine(dir, "B.DXF"), Dxf({"0", "DIM"}, Pairs(0, "DIMENSION", 5, "20", 8, "DIM", 2, "*D1", 1, "ABC", 70, "32")))
-        Dim ws = Sheet("寸法上書")
+        Dim ws = Blank("寸法上書")
         ws.Cells(8, 3).Value = 255 : ws.Cells(8, 4).Value = 255 : ws.Cells(8, 5).Value = 0
         ws.Cells(12, 2).Value = Path.Combine(dir, "A.DXF")
         ws.Cells(13, 2).Value = Path.Combine(dir, "B.DXF")

@@ -15,7 +15,23 @@ Friend Module Jobs
         {"延長距離", {4, "iRowDis", 16, "iRowDisOut", 39, "AnsPath_Dis"}},
         {"寸法上書", {5, "iRowInp", 11, Nothing, 0, "AnsPath_Inp"}}}
 
-    Private Sub Invoke(ByVal name As String, ParamArray args As Object())
+    ''' <summary>Per job: the sheet's input cells, emptied before a test fills them.</summary>
+    Private ReadOnly Inputs As New Dictionary(Of String, String()) From {
+        {"画層変換", {"B5:C12", "B16:B35"}},
+        {"材料出力", {"C6:K6", "C13:E13", "B17:B36"}},
+        {"修正箇所", {"C6:E7", "B11:B30", "E11:E30"}},
+        {"延長距離", {"B5:B6", "F5", "C13:E13", "B17:B36"}},
+        {"寸法上書", {"C8:E8", "B12:B31"}}}
+
+    Friend Function Blank(ByVal job As String) As Microsoft.Office.Interop.Excel.Worksheet
+        Dim ws = Sheet(job)
+        For Each address As String In Inputs(job)
+            ws.Range(address).Value = ""
+        Next
+        Return ws
+    End Function
+
+    Friend Sub Invoke(ByVal name As String, ParamArray args As Object())
         Try
             GetType(Ribbon1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(TheRibbon, args)
         Catch ex As TargetInvocationException

@@ -6,7 +6,7 @@ Public Class LicenceTests
         Dim dir As String = NewFolder()
         Dim drawing As String = Path.Combine(dir, "A.DXF")
         File.WriteAllText(drawing, "  0" & vbCrLf & "EOF" & vbCrLf)
-        Dim ws = Sheet("画層変換")
+        Dim ws = Blank("画層変換")
         ws.Cells(5, 2).Value = "OLD"
         ws.Cells(5, 3).Value = "NEW"
         ws.Cells(16, 2).Value = drawing
