@@ -43,6 +43,7 @@ Partial Public Class Sheet11
 
         Me.Range("J1").Value = ""
         Me.Range("J3").Value = ""
+        Me.Range("J4").Value = ""
         Me.Range("J6").Value = ""
         Me.Range("J7").Value = ""
         Me.Range("L6").Value = ""

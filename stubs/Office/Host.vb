@@ -65,7 +65,7 @@ Namespace OfficeStandIn
         Public Sub New(ByVal host As Host, ByVal document As String)
             _host = host
             Text = IO.Path.GetFileName(document) & " - Excel"
-            Size = New Size(1200, 800)
+            Size = New Size(1400, 850)
             Dim ribbon As New TabControl With {.Dock = DockStyle.Top, .Height = 130}
             For Each r As RibbonBase In host.Ribbons
                 For Each t As RibbonTab In r.Tabs
@@ -87,11 +87,13 @@ Namespace OfficeStandIn
             AddHandler host.Application.ActiveSheetChanged, Sub() ShowActive()
             AddHandler _pages.SelectedIndexChanged, Sub() host.Application.ActiveSheet = host.Application.Sheets(_pages.SelectedIndex)
             AddHandler FormClosed, Sub() host.Shutdown()
+            ' Code behind the sheets' own controls changes cells too: the grid shows them as they stand.
+            Dim repaint As New Timer With {.Interval = 500, .Enabled = True}
+            AddHandler repaint.Tick, Sub() _grids(_pages.SelectedIndex).Invalidate()
         End Sub
 
         Private Sub ShowActive()
             _pages.SelectedIndex = _host.Application.Sheets.IndexOf(CType(_host.Application.ActiveSheet, InteropExcel.Worksheet))
-            _grids.ForEach(Sub(g) g.Invalidate())
         End Sub
 
         Private Function GroupBox(ByVal g As RibbonGroup) As Control
@@ -107,10 +109,7 @@ Namespace OfficeStandIn
                 Dim button As New Button With {.Text = b.Label, .Image = If(b.ShowImage, b.Image, Nothing), .AutoSize = True,
                     .TextImageRelation = If(large, TextImageRelation.ImageAboveText, TextImageRelation.ImageBeforeText),
                     .MinimumSize = New Size(70, If(large, 80, 30))}
-                AddHandler button.Click, Sub()
-                                             b.PerformClick()
-                                             _grids.ForEach(Sub(grid) grid.Invalidate())
-                                         End Sub
+                AddHandler button.Click, Sub() b.PerformClick()
                 items.Controls.Add(button)
             Next
             box.Controls.Add(items)
