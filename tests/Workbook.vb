@@ -44,25 +44,52 @@ Friend Module Workbook
     End Function
 
     Friend Function Field(ByVal target As Object, ByVal name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+        Dim t As Type = target.GetType()
+        While t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) Is Nothing
+            t = t.BaseType
+        End While
+        Return t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
     End Function
 
     ''' <summary>
-    ''' Runs body and answers each message box that it shows with the next of answers (OK when
-    ''' they run out); returns the boxes' texts in order.
+    ''' Runs body and answers each dialog that it shows with the next of answers: a message box
+    ''' with the button of that text (OK when they run out), a file dialog with those paths, a
+    ''' colour dialog with that colour. Returns the message boxes' texts in order.
     ''' </summary>
-    Friend Function Answering(ByVal body As Action, ParamArray answers As String()) As List(Of String)
+    Friend Function Answering(ByVal body As Action, ParamArray answers As Object()) As List(Of String)
         Dim seen As New List(Of String)
         Dim handled As New HashSet(Of Form)
-        Dim pending As New Queue(Of String)(answers)
+        Dim pending As New Queue(Of Object)(answers)
         Dim timer As New Timer With {.Interval = 50}
+        Dim failure As Exception = Nothing
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible OrElse Not handled.Add(f) Then Continue For
-                    seen.Add(CStr(Field(f, "msgbox_text")))
-                    Dim answer As String = If(pending.Count > 0, pending.Dequeue(), "OK")
-                    f.Controls.OfType(Of Button)().Single(Function(b) b.Text = answer).PerformClick()
+                    Try
+                        If Not f.Visible OrElse handled.Contains(f) Then Continue For
+                        If f.GetType().Name = "MessageBoxForm" Then
+                            handled.Add(f)
+                            seen.Add(CStr(Field(f, "msgbox_text")))
+                            Dim answer As String = If(pending.Count > 0, CStr(pending.Dequeue()), "OK")
+                            f.Controls.OfType(Of Button)().Single(Function(b) b.Text = answer).PerformClick()
+                        ElseIf f.GetType().Name = "DialogForm" Then
+                            handled.Add(f)
+                            Dim dialog As Object = Field(f, "owner")
+                            Dim answer As Object = pending.Dequeue()
+                            If TypeOf dialog Is FileDialog Then
+                                Dim paths = CType(answer, String())
+                                CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = If(paths.Length = 1, paths(0), String.Join(" ", paths.Select(Function(p) """" & p & """")))
+                                CType(Field(dialog, "openSaveButton"), Button).PerformClick()
+                            Else
+                                dialog.GetType().GetMethod("UpdateControls", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {answer})
+                                CType(Field(dialog, "okButton"), Button).PerformClick()
+                            End If
+                        End If
+                    Catch ex As Exception
+                        ' A dialog that could not be answered is closed, so the run goes on and fails.
+                        failure = If(failure, ex)
+                        f.Close()
+                    End Try
                 Next
             End Sub
         timer.Start()
@@ -71,6 +98,7 @@ Friend Module Workbook
         Finally
             timer.Dispose()
         End Try
+        If failure IsNot Nothing Then Throw New InvalidOperationException("A dialog could not be answered.", failure)
         Return seen
     End Function
 End Module

@@ -89,7 +89,7 @@ Namespace Microsoft.Office.Interop.Excel
                 name = source.Name & " " & n
             End While
             Dim copy As IXLPicture = Xl.AddPicture(New IO.MemoryStream(source.Picture.ImageStream.ToArray()), source.Picture.Format, name)
-            copy.WithSize(source.Picture.Width, source.Picture.Height).MoveTo(source.Picture.Left, source.Picture.Top)
+            copy.MoveTo(source.Picture.Left, source.Picture.Top)
         End Sub
     End Class
 
