@@ -53,7 +53,7 @@ Public Class JobTests
         Assert.Equal({"PL", "9", "200", "300"}, {3, 4, 5, 6}.Select(Function(c) CStr(ws.Cells(41, c).Value)))
         Assert.Equal(Path.Combine(dir, "B.DXF"), ws.Cells(42, 2).Value)
         Assert.Equal({"H", "300", "150"}, {3, 4, 5}.Select(Function(c) CStr(ws.Cells(43, c).Value)))
-        Assert.Equal({"A.DXF", "A_AMat.DXF", "B.DXF", "B_AMat.DXF"}, Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal({"A.DXF", "A_AMat.DXF", "B.DXF", "B_AMat.DXF"}, Files(dir))
     End Sub
 
     <Fact>
@@ -84,7 +84,7 @@ Public Class JobTests
         Assert.Contains(Pairs(0, "CIRCLE", 5, "22", 8, "WALL_ADD"), r)
         Assert.Contains(Pairs(0, "LINE", 5, "105", 8, "WALL_DEL", 10, "0.0", 20, "5.0"), r)
         Assert.Contains(Pairs(9, "$HANDSEED", 5, "106"), r)
-        Assert.Equal({"NEW.DXF", "NEW_ARev.DXF", "OLD.DXF", "SAME.DXF"}, Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal({"NEW.DXF", "NEW_ARev.DXF", "OLD.DXF", "SAME.DXF"}, Files(dir))
     End Sub
 
     <Fact>
@@ -125,7 +125,7 @@ Public Class JobTests
         Next
         Assert.Equal(Path.Combine(dir, "B.DXF"), ws.Cells(45, 2).Value)
         Assert.Equal(7.0, CDbl(ws.Cells(46, 5).Value))
-        Assert.Equal({"A.DXF", "A_ADis.DXF", "B.DXF", "B_ADis.DXF"}, Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal({"A.DXF", "A_ADis.DXF", "B.DXF", "B_ADis.DXF"}, Files(dir))
     End Sub
 
     <Fact>
@@ -153,7 +153,7 @@ Public Class JobTests
         Assert.Contains(Pairs(0, "DIMENSION", 5, "22", 8, "DIM", 62, "     7", 2, "*D3"), a)
         Dim b = File.ReadAllText(Path.Combine(dir, "B_AInp.DXF")).Replace(vbCr, "")
         Assert.Contains(Pairs(0, "DIMENSION", 5, "20", 8, "DIMIDXF", 62, "   256", 2, "*D1"), b)
-        Assert.Equal({"A.DXF", "A_AInp.DXF", "B.DXF", "B_AInp.DXF"}, Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal({"A.DXF", "A_AInp.DXF", "B.DXF", "B_AInp.DXF"}, Files(dir))
     End Sub
 
 End Class

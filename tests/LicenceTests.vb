@@ -23,7 +23,7 @@ Public Class LicenceTests
                       "[画層変換]実行時にエラーが発生しました。"}, damaged)
         Assert.True(CInt(Field(TheRibbon, "iErr")) > 0)
 
-        Assert.Equal({"A.DXF", "IDXF_ORGB_ActiveFile.txt"}, Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal({"A.DXF", "IDXF_ORGB_ActiveFile.txt"}, Files(dir))
         Assert.Null(ws.Cells(16, 5).Value)
     End Sub
 

@@ -7,10 +7,6 @@ Public Class RuleTests
         Return p
     End Function
 
-    Private Shared Function Files(ByVal dir As String) As IEnumerable(Of String)
-        Return Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal)
-    End Function
-
     <Fact>
     Public Sub LayerSheetMistakesAreMarkedAndStopTheJob()
         Dim dir As String = NewFolder()

@@ -43,6 +43,11 @@ Friend Module Workbook
         Return dir
     End Function
 
+    ''' <summary>The names of the files in dir, in order.</summary>
+    Friend Function Files(ByVal dir As String) As IEnumerable(Of String)
+        Return Directory.GetFiles(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal)
+    End Function
+
     Friend Function Field(ByVal target As Object, ByVal name As String) As Object
         Dim t As Type = target.GetType()
         While t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) Is Nothing
