@@ -13,12 +13,20 @@ Namespace OfficeStandIn
     Public Class Host
         Public ReadOnly Property Application As InteropExcel.Application
         Public ReadOnly Property Items As New List(Of HostItemBase)
-        Public ReadOnly Property Ribbons As New List(Of RibbonBase)
+        Private _factory As Factory
+
+        ''' <summary>The ribbons, as the factory keeps them.</summary>
+        Public ReadOnly Property Ribbons As List(Of RibbonBase)
+            Get
+                Return _factory.GetRibbonFactory().Ribbons
+            End Get
+        End Property
 
         ''' <summary>Opens the document as Excel does and starts the customization in it.</summary>
         Public Shared Function Open(ByVal customization As Assembly, ByVal document As String) As Host
             Dim h As New Host(New InteropExcel.Application(New XLWorkbook(document)))
             Dim factory As New Factory(h.Application)
+            h._factory = factory
             Dim startup = From t In customization.GetTypes()
                           Let a = t.GetCustomAttribute(Of StartupObjectAttribute)()
                           Where a IsNot Nothing Order By a.Order Select t
@@ -29,7 +37,7 @@ Namespace OfficeStandIn
             h.Items.ForEach(Sub(i) i.RunDataBindings())
             h.Items.ForEach(Sub(i) i.RunFinish())
             For Each t As Type In customization.GetTypes().Where(Function(x) GetType(RibbonBase).IsAssignableFrom(x) AndAlso Not x.IsAbstract)
-                h.Ribbons.Add(CType(Activator.CreateInstance(t), RibbonBase))
+                Activator.CreateInstance(t)
             Next
             h.Ribbons.ForEach(Sub(r) r.RaiseLoad())
             Return h
