@@ -459,12 +459,12 @@ Partial Public Class Ribbon1
             xlSheet1.Range("E17:E36").Value = ""
             xlSheet1.Range("E17:E36").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
-            If iRowDisOut >= 40 Then
-                xlSheet1.Range("B40:G" & Trim(Str(iRowDisOut))).Value = ""
+            If iRowDis >= 40 Then
+                xlSheet1.Range("B40:G" & Trim(Str(iRowDis))).Value = ""
             End If
 
             If iRowDisOut >= 40 Then
-                xlSheet1.Range("B40:C" & Trim(Str(iRowDisOut))).Value = ""
+                xlSheet1.Range("B40:G" & Trim(Str(iRowDisOut))).Value = ""
             End If
 
             shapes1 = xlSheet1.Shapes
