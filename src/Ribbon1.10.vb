@@ -88,14 +88,15 @@ Partial Public Class Ribbon1
         Dim LineD As String = ""
         Dim LineL As String = ""
 
-        ' Zero means use the drawing's TEXTSIZE. The assignment stays in the field, so later files
-        ' keep this height.
-        If Htd = 0 Then
-            Htd = TEXTSIZE
+        ' Zero means use this drawing's TEXTSIZE. The field keeps the sheet's value, so each file
+        ' takes its own height.
+        Dim HtdNow As Double = Htd
+        If HtdNow = 0 Then
+            HtdNow = TEXTSIZE
         End If
 
         ' Only LineT, the label height, is kept from this call.
-        Call ConvertStringD(Htd, 1.0, LineT, Line7)
+        Call ConvertStringD(HtdNow, 1.0, LineT, Line7)
 
         ' DXF is read as pairs of lines, code then value. Codes are compared as right-aligned
         ' three-character strings, so "  2" must match exactly. The file must contain an ENTITIES
@@ -355,9 +356,9 @@ Partial Public Class Ribbon1
                         End If
                     Next
 
-                    ' Only a flag of exactly 1 counts as closed. The first vertex is then appended
+                    ' Bit 1 of the flag marks a closed polyline. The first vertex is then appended
                     ' so the closing segment is measured too.
-                    If ZU_KEI = 1 Then
+                    If (ZU_KEI And 1) = 1 Then
                         LWPKAISMAX = LWPKAISMAX + 1
                         Gx(LWPKAISMAX) = Gx(1)
                         Gy(LWPKAISMAX) = Gy(1)
@@ -420,14 +421,14 @@ Partial Public Class Ribbon1
         ' ENDSEC was kept out of the entity ranges, so it is written here.
         srcFileWriter.WriteLine("  0" & vbCrLf & "ENDSEC")
 
-        ' Copies the remaining sections through the EOF pair unchanged.
+        ' Copies the remaining sections through the EOF pair, or to the end of the file, unchanged.
         Do
             Buff1 = srcFileReader.ReadLine
             Buff2 = srcFileReader.ReadLine
             srcFileWriter.WriteLine(Buff1)
             srcFileWriter.WriteLine(Buff2)
 
-        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        Loop Until Buff1 = "  0" And Buff2 = "EOF" Or srcFileReader.EndOfStream
 
         srcFileReader.Close()
         srcFileWriter.Close()

@@ -108,11 +108,11 @@ Partial Public Class Ribbon1
 
         j = 1
         Do
-            ' A block runs from its start row to the row holding AcDbBlockEnd, the last pair of
-            ' its ENDBLK record.
+            ' A block runs from its start row to the row before the next BLOCK record or the final
+            ' ENDSEC, the last pair of its ENDBLK record, with or without subclass markers.
             For jj = j + 1 To i
-                If Tbl2(jj) = "AcDbBlockEnd" Then
-                    j8 = jj
+                If Tbl1(jj) = "  0" And (Tbl2(jj) = "BLOCK" Or Tbl2(jj) = "ENDSEC") Then
+                    j8 = jj - 1
                     Exit For
                 End If
             Next
@@ -139,9 +139,10 @@ Partial Public Class Ribbon1
 
             For jj = j To j8
 
-                ' Any code 2 name containing "*D" marks the block as a dimension block.
-                If Tbl1(jj) = "  2" And InStr(Tbl2(jj), "*D") <> 0 Then
-                    j8flg(jjj) = 1
+                ' The block's own name, its first code 2, marks a dimension block when it contains
+                ' "*D"; a code 2 of an entity inside the block does not.
+                If Tbl1(jj) = "  2" Then
+                    If InStr(Tbl2(jj), "*D") <> 0 Then j8flg(jjj) = 1
                     Exit For
                 End If
 
@@ -354,7 +355,7 @@ Partial Public Class Ribbon1
             Buff2 = io.ReadLine
             ioN.WriteLine(Buff1)
             ioN.WriteLine(Buff2)
-        Loop Until (Buff1 = "  0" And Buff2 = "EOF")
+        Loop Until (Buff1 = "  0" And Buff2 = "EOF") Or io.EndOfStream
 
         io.Close()
         ioN.Close()

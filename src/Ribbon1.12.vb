@@ -64,9 +64,9 @@ Partial Public Class Ribbon1
                     sNLay(nlLay) = UCase(sWk(1))
                     sCNLay(nlLay) = UCase(sWk(2))
                 ElseIf sWk(1) = "" Then
-                    Call OutCellErr(IRow, 3, 4, "変換する画層名を入力してください。")
+                    Call OutCellErr(IRow, 2, 4, "変換する画層名を入力してください。")
                 ElseIf sWk(2) = "" Then
-                    Call OutCellErr(IRow, 2, 4, "変換後の画層名を入力してください。")
+                    Call OutCellErr(IRow, 3, 4, "変換後の画層名を入力してください。")
                 End If
             Next
             If nlLay = 0 Then
@@ -205,7 +205,7 @@ Partial Public Class Ribbon1
                 IRow = iW1 + 4
                 sWk(1) = Trim(xlsWs.Cells(IRow, 2).Value)
                 If sWk(1) = "" Then      '空行
-                ElseIf sWk(1) = "DEFPOINTS" Then
+                ElseIf UCase(sWk(1)) = "DEFPOINTS" Then
                     Call OutCellErr(IRow, 2, 3, "画層名DEFPOINTSは指定できません。")
                 ElseIf Not sWk(1) = "" Then       '画層名入力
                     For Ix = 1 To ndLay

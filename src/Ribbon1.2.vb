@@ -47,8 +47,13 @@ Partial Public Class Ribbon1
                 End If
 
             End If
-            ' The working sheet is cleared before the template is pasted over the same range.
-            oSheet.Range("A1:L40").Delete()
+            ' The working sheet is cleared before the template is pasted over the same range, and
+            ' its shapes are removed, so the template's shapes pasted below are the only ones.
+            ' Clearing, unlike deleting, shifts no cell from outside the range into it.
+            oSheet.Range("A1:L40").Clear()
+            For Each o As Excel.Shape In oSheet.Shapes
+                o.Delete()
+            Next
 
             ' Sheet6 to Sheet10 are the templates for Sheet1 to Sheet5, in the same order as the
             ' working sheets above.

@@ -53,25 +53,27 @@ Partial Public Class Ribbon1
             '画層変換-------------------------------------------------
             '上書きにすると、落ちる！！！！
             If ACADVER >= 1021 Then
-                Dim SR8 As New StreamReader(sPath)
-                Dim SW8 As New StreamWriter(sAnsPath, False)
-                ' Reset for each file so the layer-table state of the previous file does not carry
-                ' over.
-                iFlg = 0
+                Using SR8 As New StreamReader(sPath), SW8 As New StreamWriter(sAnsPath, False)
+                    ' Reset for each file so the layer-table state of the previous file does not
+                    ' carry over.
+                    iFlg = 0
 
-                Do
-                    Buff1 = SR8.ReadLine()
-                    Buff2 = SR8.ReadLine()
-                    ' ChangeLay must run before the pair is written, because it may replace Buff2
-                    ' in place.
-                    Call ChangeLay(iFlg, Buff1, Buff2, iDCNLay)
-                    SW8.WriteLine(Buff1)
-                    SW8.WriteLine(Buff2)
+                    ' The copy ends at the EOF marker, or at the end of the file when the marker is
+                    ' missing or padded.
+                    Do
+                        Buff1 = SR8.ReadLine()
+                        Buff2 = SR8.ReadLine()
+                        ' ChangeLay must run before the pair is written, because it may replace
+                        ' Buff2 in place.
+                        Call ChangeLay(iFlg, Buff1, Buff2, iDCNLay)
+                        SW8.WriteLine(Buff1)
+                        SW8.WriteLine(Buff2)
 
-                Loop Until Buff2 = "EOF"
+                    Loop Until Buff2 = "EOF" Or SR8.EndOfStream
 
-                SR8.Close()
-                SW8.Close()
+                    SR8.Close()
+                    SW8.Close()
+                End Using
 
             ElseIf ACADVER = 1018 Or ACADVER = 1015 Or ACADVER = 1009 Then
                 Dim SRJIS As New StreamReader(sPath, System.Text.Encoding.GetEncoding("shift_jis"))
@@ -145,7 +147,7 @@ Partial Public Class Ribbon1
 
             End If
 
-        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        Loop Until Buff1 = "  0" And Buff2 = "EOF" Or SR8.EndOfStream
 
         SR8.Close()
 
@@ -219,9 +221,12 @@ Partial Public Class Ribbon1
         Dim SR8 As New StreamReader(sPath)
 
         '追加matと共通
+        ' A file that ends before any ENDSEC, or whose group codes are not right-aligned, is not
+        ' one the jobs can read.
         Do
             Buff1 = SR8.ReadLine()
             Buff2 = SR8.ReadLine()
+            If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
 
             If UCase(Trim(Buff2)) = "$ACADVER" Then
                 Buff1 = SR8.ReadLine()
@@ -269,6 +274,7 @@ Partial Public Class Ribbon1
             Do
                 Buff1 = SRo.ReadLine()
                 Buff2 = SRo.ReadLine()
+                If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
 
                 If UCase(Trim(Buff2)) = "$ACADVER" Then
                     Buff1 = SRo.ReadLine()

@@ -42,10 +42,11 @@ Partial Public Class Ribbon1
         SS = New System.IO.StreamReader(sWPath)
         SW = New System.IO.StreamWriter(sAnsPath, False)
         ' The file is read as pairs of lines, a group code and then its value. Everything up to
-        ' the ENTITIES section name is copied unchanged.
+        ' the ENTITIES section name is copied unchanged; a file without one is an error.
         Do
             Buff1 = SS.ReadLine
             Buff2 = SS.ReadLine
+            If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
             SW.WriteLine(Buff1)
             SW.WriteLine(Buff2)
         Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
@@ -160,7 +161,7 @@ Partial Public Class Ribbon1
             Buff2 = SS.ReadLine()
             SW.WriteLine(Buff1)
             SW.WriteLine(Buff2)
-        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        Loop Until Buff1 = "  0" And Buff2 = "EOF" Or SS.EndOfStream
         SS.Close()
         SW.Close()
 
@@ -350,18 +351,18 @@ Partial Public Class Ribbon1
 
 
     ''' <summary>
-    ''' Layer names of 31 or more characters (255 or more when ACADVER is not 1009) are cut to 27
-    ''' (or 251), so that the 4-character IDXF suffix added by the caller ends them at 31 (or 255).
+    ''' Layer names longer than 27 characters (251 when ACADVER is not 1009) are cut to 27 (or
+    ''' 251), so that the 4-character suffix added by the caller ends them at 31 (or 255) at most.
     ''' Example: a 40-character name under 1009 becomes 27 + 4 = 31.
     ''' </summary>
     Private Sub TrimLayerName(ByRef Bf2 As String)
 
         If ACADVER = 1009 Then
-            If Len(Bf2) >= 31 Then
+            If Len(Bf2) > 27 Then
                 Bf2 = Left(Bf2, 27)
             End If
         Else
-            If Len(Bf2) >= 255 Then
+            If Len(Bf2) > 251 Then
                 Bf2 = Left(Bf2, 251)
             End If
         End If
@@ -378,144 +379,146 @@ Partial Public Class Ribbon1
         Dim iWithinDEP As Integer
 
         If ACADVER >= 1021 Then
-            Dim SR As System.IO.StreamReader
-            Dim SW As System.IO.StreamWriter
+            Using SR As New System.IO.StreamReader(sPath), SW As New System.IO.StreamWriter(sWPath, False)
 
-            SR = New System.IO.StreamReader(sPath)
-            SW = New System.IO.StreamWriter(sWPath, False)
+                ' A file without a LAYER table or an ENTITIES section stops the job for this file
+                ' with an error; the copy to EOF ends at the end of the file too.
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  2" And Buff2 = "LAYER"
 
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  2" And Buff2 = "LAYER"
-
-            ' In the layer table, group 2 names the layer and iWithinDEP holds until the next
-            ' name, so the DEFPOINTS entry keeps its colour. The name test ignores case.
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                If Buff1 = "  2" And UCase(Buff2) = "DEFPOINTS" Then
-                    iWithinDEP = 1
-                End If
-                If Buff1 = "  2" And UCase(Buff2) <> "DEFPOINTS" Then
-                    iWithinDEP = 0
-                End If
-                ' Only non-negative colours are replaced, so a negative value, which marks a layer
-                ' as off, is kept. A non-numeric value reads as 0 and is replaced.
-                If iWithinDEP = 0 And Buff1 = " 62" Then
-                    If Val(Trim$(Buff2)) >= 0 Then
-                        Buff2 = sColor
+                ' In the layer table, group 2 names the layer and iWithinDEP holds until the next
+                ' name, so the DEFPOINTS entry keeps its colour. The name test ignores case.
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 = "  2" And UCase(Buff2) = "DEFPOINTS" Then
+                        iWithinDEP = 1
                     End If
-                End If
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  0" And Buff2 = "ENDTAB"
-
-            ' Sections between the layer table and ENTITIES, including block definitions, are
-            ' copied without recolouring.
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
-
-            ' Here group 8 gives the entity's layer, and the flag from the previous layer holds
-            ' until the next group 8 appears.
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                If Buff1 = "  8" And UCase(Buff2) = "DEFPOINTS" Then
-                    iWithinDEP = 1
-                End If
-                If Buff1 = "  8" And UCase(Buff2) <> "DEFPOINTS" Then
-                    iWithinDEP = 0
-                End If
-                If iWithinDEP = 0 And Buff1 = " 62" Then
-                    If Val(Trim$(Buff2)) >= 0 Then
-                        Buff2 = sColor
+                    If Buff1 = "  2" And UCase(Buff2) <> "DEFPOINTS" Then
+                        iWithinDEP = 0
                     End If
-                End If
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  0" And Buff2 = "ENDSEC"
+                    ' Only non-negative colours are replaced, so a negative value, which marks a layer
+                    ' as off, is kept. A non-numeric value reads as 0 and is replaced.
+                    If iWithinDEP = 0 And Buff1 = " 62" Then
+                        If Val(Trim$(Buff2)) >= 0 Then
+                            Buff2 = sColor
+                        End If
+                    End If
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  0" And Buff2 = "ENDTAB"
 
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  0" And Buff2 = "EOF"
+                ' Sections between the layer table and ENTITIES, including block definitions, are
+                ' copied without recolouring.
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
 
-            SR.Close()
-            SW.Close()
+                ' Here group 8 gives the entity's layer, and the flag from the previous layer holds
+                ' until the next group 8 appears.
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 = "  8" And UCase(Buff2) = "DEFPOINTS" Then
+                        iWithinDEP = 1
+                    End If
+                    If Buff1 = "  8" And UCase(Buff2) <> "DEFPOINTS" Then
+                        iWithinDEP = 0
+                    End If
+                    If iWithinDEP = 0 And Buff1 = " 62" Then
+                        If Val(Trim$(Buff2)) >= 0 Then
+                            Buff2 = sColor
+                        End If
+                    End If
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  0" And Buff2 = "ENDSEC"
+
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  0" And Buff2 = "EOF" Or SR.EndOfStream
+
+                SR.Close()
+                SW.Close()
+            End Using
         ElseIf ACADVER = 1018 Or ACADVER = 1015 Or ACADVER = 1009 Then
-            Dim SR As System.IO.StreamReader
-            Dim SW As System.IO.StreamWriter
-            SR = New System.IO.StreamReader(sPath, System.Text.Encoding.GetEncoding("shift_jis"))
-            SW = New System.IO.StreamWriter(sWPath, False, System.Text.Encoding.GetEncoding("shift_jis"))
+            Using SR As New System.IO.StreamReader(sPath, System.Text.Encoding.GetEncoding("shift_jis")),
+                  SW As New System.IO.StreamWriter(sWPath, False, System.Text.Encoding.GetEncoding("shift_jis"))
 
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  2" And Buff2 = "LAYER"
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  2" And Buff2 = "LAYER"
 
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                If Buff1 = "  2" And UCase(Buff2) = "DEFPOINTS" Then
-                    iWithinDEP = 1
-                End If
-                If Buff1 = "  2" And UCase(Buff2) <> "DEFPOINTS" Then
-                    iWithinDEP = 0
-                End If
-                If iWithinDEP = 0 And Buff1 = " 62" Then
-                    If Val(Trim$(Buff2)) >= 0 Then
-                        Buff2 = sColor
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 = "  2" And UCase(Buff2) = "DEFPOINTS" Then
+                        iWithinDEP = 1
                     End If
-                End If
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  0" And Buff2 = "ENDTAB"
-
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
-
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                If Buff1 = "  8" And UCase(Buff2) = "DEFPOINTS" Then
-                    iWithinDEP = 1
-                End If
-                If Buff1 = "  8" And UCase(Buff2) <> "DEFPOINTS" Then
-                    iWithinDEP = 0
-                End If
-                If iWithinDEP = 0 And Buff1 = " 62" Then
-                    If Val(Trim$(Buff2)) >= 0 Then
-                        Buff2 = sColor
+                    If Buff1 = "  2" And UCase(Buff2) <> "DEFPOINTS" Then
+                        iWithinDEP = 0
                     End If
-                End If
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  0" And Buff2 = "ENDSEC"
+                    If iWithinDEP = 0 And Buff1 = " 62" Then
+                        If Val(Trim$(Buff2)) >= 0 Then
+                            Buff2 = sColor
+                        End If
+                    End If
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  0" And Buff2 = "ENDTAB"
 
-            Do
-                Buff1 = SR.ReadLine
-                Buff2 = SR.ReadLine
-                SW.WriteLine(Buff1)
-                SW.WriteLine(Buff2)
-            Loop Until Buff1 = "  0" And Buff2 = "EOF"
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
 
-            SR.Close()
-            SW.Close()
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    If Buff1 = "  8" And UCase(Buff2) = "DEFPOINTS" Then
+                        iWithinDEP = 1
+                    End If
+                    If Buff1 = "  8" And UCase(Buff2) <> "DEFPOINTS" Then
+                        iWithinDEP = 0
+                    End If
+                    If iWithinDEP = 0 And Buff1 = " 62" Then
+                        If Val(Trim$(Buff2)) >= 0 Then
+                            Buff2 = sColor
+                        End If
+                    End If
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  0" And Buff2 = "ENDSEC"
+
+                Do
+                    Buff1 = SR.ReadLine
+                    Buff2 = SR.ReadLine
+                    SW.WriteLine(Buff1)
+                    SW.WriteLine(Buff2)
+                Loop Until Buff1 = "  0" And Buff2 = "EOF" Or SR.EndOfStream
+
+                SR.Close()
+                SW.Close()
+            End Using
         Else
             iErr = iErr + 1
             Exit Sub

@@ -7,7 +7,8 @@ Partial Public Class Ribbon1
     ''' Adds a copy of every LAYER table entry with a new handle, the name plus "IDXF" and colour
     ''' sColor(1), then moves $HANDSEED past the new handles. Lines are read as pairs: a group code
     ''' right-aligned in three characters, then its value. All tests are exact string matches. The
-    ''' file must hold a "  2"/"LAYER" pair, an ENDTAB after it and a final "  0"/"EOF".
+    ''' file must hold a "  2"/"LAYER" pair and an ENDTAB after it; the copy ends at a final
+    ''' "  0"/"EOF" or at the end of the file.
     ''' </summary>
     Private Sub AddLayer8()
         ' 前提：LAYERのエントリーは｢8」の位置に必ずあること
@@ -140,7 +141,7 @@ Partial Public Class Ribbon1
             End If
             cWriter_2.WriteLine(Buff1)
             cWriter_2.WriteLine(Buff2)
-        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        Loop Until Buff1 = "  0" And Buff2 = "EOF" Or cReader_1.EndOfStream
 
         cReader_1.Close()
         cWriter_2.Close()
@@ -551,12 +552,12 @@ Partial Public Class Ribbon1
             Yx = 0
             Do
                 Yx = Yx + 1
-                ' nC1 and nC2 are the first "\" and the first ";" in the whole text. When no ";"
+                ' nC1 is the first "\" in the text and nC2 the first ";" after it. When no ";"
                 ' follows the "\", the text does not change, so only the 1000-pass cap ends the
                 ' loop.
                 nC1 = InStr(sText, "\")
                 If nC1 <> 0 Then
-                    nC2 = InStr(sText, ";")
+                    nC2 = InStr(nC1, sText, ";")
                     If nC2 > nC1 Then
                         '＊ この時点で同時にコントロールコードも削除
                         StReplace(sText, Mid(sText, nC1, nC2 - nC1 + 1), " ")
@@ -578,9 +579,6 @@ Partial Public Class Ribbon1
             StReplace(sText, "X", " ")
             StReplace(sText, "x", " ")
             StReplace(sText, "￡￡", "\")
-            ' Separators replaced at the end leave trailing spaces, which would end the last word
-            ' late or leave the words unset.
-            sText = Trim(sText)
             ' sText変数に代入し１文字ずつ解析
             Iz = Len(sText)
             If Iz = 0 Then Exit Sub
@@ -612,9 +610,9 @@ Partial Public Class Ribbon1
                         If sCode(Yx) <> " " And sCode(Yx) <> "　" Then
                             ' 次の文字に到達
                             nPart = nPart + 1
-                            ' Word counting stops when nPart reaches 10, the upper bound of BitNow
-                            ' and BitEnd.
-                            If nPart = 10 Then GoTo EXITBIT
+                            ' Word counting stops after the tenth word, the upper bound of BitNow
+                            ' and BitEnd; later words are dropped.
+                            If nPart > 10 Then nPart = 10 : GoTo EXITBIT
                             If Yx = Iz Then
                                 ' sText の最後の文字だった時
                                 BitNow(nPart) = Iz
@@ -628,20 +626,22 @@ Partial Public Class Ribbon1
                         End If
                     Next Yx
                     ' sText処理済
-                    Exit Sub
+                    Exit Do
                 Else                    ' スペースの発見（文字列の時）
                     For Yx = ix + 1 To Iz
-                        If Yx = Iz Then
-                            ' 文字列のまま終る時
-                            BitEnd(nPart) = Iz
-                            Exit For
-                        End If
+                        ' A space ends the word before the end of the text does, so a trailing
+                        ' space is not part of the last word.
                         If sCode(Yx) = " " Or sCode(Yx) = "　" Then
                             ' スペース発見
                             BitEnd(nPart) = Yx - 1
                             nFlag = 1
                             ix = Yx
                             Continue Do
+                        End If
+                        If Yx = Iz Then
+                            ' 文字列のまま終る時
+                            BitEnd(nPart) = Iz
+                            Exit For
                         End If
                     Next Yx
                 End If

@@ -144,8 +144,8 @@ Rev_Result:
     ''' <summary>
     ''' Compares new and old files pair by pair (group code line, value line) in the LAYER table,
     ''' the BLOCKS section and the ENTITIES section. The header is skipped, so HANDSEED changes
-    ''' alone leave iDef at 0. Each file must contain every marker, because the scan loops stop only
-    ''' on them.
+    ''' alone leave iDef at 0. A file that ends before the LAYER or ENTITIES name it looks for
+    ''' stops the job for this pair with an error; the BLOCKS name must be there.
     ''' </summary>
     Private Sub CompA8_Rev(ByRef iDef As Integer)
         Dim FileS As StreamReader
@@ -162,11 +162,13 @@ Rev_Result:
         Do
             Buff1 = FileS.ReadLine()
             Buff2 = FileS.ReadLine()
+            If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
         Loop Until Buff1 = "  2" And Buff2 = "LAYER"
 
         Do
             BufO1 = FileO.ReadLine
             BufO2 = FileO.ReadLine
+            If BufO1 Is Nothing Then Throw New IO.EndOfStreamException()
         Loop Until BufO1 = "  2" And BufO2 = "LAYER"
 
         Do
@@ -206,11 +208,13 @@ Rev_Result:
         Do
             Buff1 = FileS.ReadLine
             Buff2 = FileS.ReadLine
+            If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
         Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
 
         Do
             BufO1 = FileO.ReadLine
             BufO2 = FileO.ReadLine
+            If BufO1 Is Nothing Then Throw New IO.EndOfStreamException()
         Loop Until BufO1 = "  2" And BufO2 = "ENTITIES"
 
         Do

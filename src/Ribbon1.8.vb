@@ -111,11 +111,12 @@ Partial Public Class Ribbon1
         iMode1 = 0
         iTmp = 1
         ' Splits the buffered section into blocks. Each block runs from the pair after the
-        ' previous AcDbBlockEnd marker up to the next one, and the first block starts at pair 1.
+        ' previous block's end up to the pair before the next BLOCK record or the final ENDSEC,
+        ' with or without subclass markers, and the first block starts at pair 1.
         Do
             For i = iTmp + 1 To iTtl_End
-                If sgr(i) = "AcDbBlockEnd" Then
-                    iEndPnt = i
+                If ss(i) = "  0" And (sgr(i) = "BLOCK" Or sgr(i) = "ENDSEC") Then
+                    iEndPnt = i - 1
                     Exit For
                 End If
             Next
@@ -172,8 +173,8 @@ Partial Public Class Ribbon1
         iTmp = 1
         Do
             For i = iTmp + 1 To iTtl_End
-                If sgr2(i) = "AcDbBlockEnd" Then
-                    iEndPnt = i
+                If ss2(i) = "  0" And (sgr2(i) = "BLOCK" Or sgr2(i) = "ENDSEC") Then
+                    iEndPnt = i - 1
                     Exit For
                 End If
             Next
@@ -249,23 +250,23 @@ Partial Public Class Ribbon1
         Next
 
         ' iNofVP marks 0 for no starred name, 1 for a name containing "*" and 2 for one containing
-        ' "*D". The second scan overrides the first, and any group 2 in the range counts, not only
-        ' the block name.
+        ' "*D". The second scan overrides the first. Only the block name, the first group 2 in the
+        ' range, counts; a group 2 of an entity inside the block does not.
         For k = 1 To iMode1
             iTmp = iStartS(k)
             iEndPnt = iaBEndPnt(k)
             iNofVP(k) = 0
 
             For i = iTmp To iEndPnt
-                If ss(i) = "  2" And InStr(sgr(i), "*") <> 0 Then
-                    iNofVP(k) = 1
+                If ss(i) = "  2" Then
+                    If InStr(sgr(i), "*") <> 0 Then iNofVP(k) = 1
                     Exit For
                 End If
             Next
 
             For i = iTmp To iEndPnt
-                If ss(i) = "  2" And InStr(sgr(i), "*D") <> 0 Then
-                    iNofVP(k) = 2
+                If ss(i) = "  2" Then
+                    If InStr(sgr(i), "*D") <> 0 Then iNofVP(k) = 2
                     Exit For
                 End If
             Next
@@ -488,9 +489,9 @@ Partial Public Class Ribbon1
         ' Appending the DEL under ent least
 
         For l = 1 To iTtl_Block1
-            ' Old blocks still marked -1 have a handle that no new block uses, and they are
-            ' written back tagged _DEL.
-            If iNofVP(l) = 0 AndAlso iNofSet_CW(l) = -1 Then
+            ' Old blocks still marked -1 have a handle that no new block uses, and unless their
+            ' own name is starred they are written back tagged _DEL.
+            If InStr(sLstOfName2(l), "*") = 0 AndAlso iNofSet_CW(l) = -1 Then
                 iTmp = iStartP(l)
                 iEndPnt = iEndP(l)
                 For i = iTmp To iEndPnt
@@ -519,10 +520,11 @@ Partial Public Class Ribbon1
 
         sw1.WriteLine("  0" + vbCrLf + "ENDSEC")
         ' After closing the merged BLOCKS section, the new file is copied on through the ENTITIES
-        ' section header. Output ends there.
+        ' section header, which it must have. Output ends there.
         Do
             Buff1 = sr1.ReadLine
             Buff2 = sr1.ReadLine
+            If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
 
             sw1.WriteLine(Buff1)
             sw1.WriteLine(Buff2)

@@ -110,9 +110,11 @@ Partial Public Class Ribbon1
             Next o
         Next n
 
+        ' An old file without an ENTITIES section is an error.
         Do
             Buff1 = streamRdr2.ReadLine
             Buff2 = streamRdr2.ReadLine
+            If Buff1 Is Nothing Then Throw New IO.EndOfStreamException()
         Loop Until Buff1 = "  2" And Buff2 = "ENTITIES"
 
         LENum = 0
@@ -362,7 +364,8 @@ NoCheck:
             End If
         Next n
         ' The readers stopped at ENDSEC without writing it, so it is written here. streamRdr1 is
-        ' already past ENDSEC, which lets the next loop copy the rest of the new file up to EOF.
+        ' already past ENDSEC, which lets the next loop copy the rest of the new file up to EOF,
+        ' or to the end of the file when the marker is missing or padded.
         streamWr.WriteLine("  0" & vbCrLf & "ENDSEC")
 
         Do
@@ -370,7 +373,7 @@ NoCheck:
             Buff2 = streamRdr1.ReadLine()
             streamWr.WriteLine(Buff1)
             streamWr.WriteLine(Buff2)
-        Loop Until Buff1 = "  0" And Buff2 = "EOF"
+        Loop Until Buff1 = "  0" And Buff2 = "EOF" Or streamRdr1.EndOfStream
 
         streamRdr1.Close()
         streamRdr2.Close()

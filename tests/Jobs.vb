@@ -69,13 +69,14 @@ Friend Module Jobs
         End Get
     End Property
 
-    ''' <summary>A DXF text: header, LAYER table of the given layers, empty BLOCKS, the entities.</summary>
-    Friend Function Dxf(ByVal layers As String(), ByVal entities As String, Optional ByVal version As String = "AC1021") As String
+    ''' <summary>A DXF text: header (and the header pairs given), LAYER table of the given layers, BLOCKS with the blocks given, the entities.</summary>
+    Friend Function Dxf(ByVal layers As String(), ByVal entities As String, Optional ByVal version As String = "AC1021", Optional ByVal header As String = "", Optional ByVal blocks As String = "") As String
         Dim b As New Text.StringBuilder()
         Dim add = Sub(code As Integer, value As String) b.Append(code.ToString().PadLeft(3)).Append(vbLf).Append(value).Append(vbLf)
         add(0, "SECTION") : add(2, "HEADER")
         add(9, "$ACADVER") : add(1, version)
         add(9, "$HANDSEED") : add(5, "100")
+        b.Append(header)
         add(0, "ENDSEC")
         add(0, "SECTION") : add(2, "TABLES")
         add(0, "TABLE") : add(2, "LAYER") : add(5, "2") : add(70, layers.Length.ToString())
@@ -83,11 +84,25 @@ Friend Module Jobs
             add(0, "LAYER") : add(5, (16 + i).ToString("X")) : add(2, layers(i)) : add(70, "0") : add(62, "7") : add(6, "CONTINUOUS")
         Next
         add(0, "ENDTAB") : add(0, "ENDSEC")
-        add(0, "SECTION") : add(2, "BLOCKS") : add(0, "ENDSEC")
+        add(0, "SECTION") : add(2, "BLOCKS") : b.Append(blocks) : add(0, "ENDSEC")
         add(0, "SECTION") : add(2, "ENTITIES")
         b.Append(entities)
         add(0, "ENDSEC") : add(0, "EOF")
         Return b.ToString()
+    End Function
+
+    ''' <summary>The DXF text without its section of that name.</summary>
+    Friend Function Without(ByVal dxf As String, ByVal section As String) As String
+        Dim start As Integer = dxf.IndexOf(Pairs(0, "SECTION", 2, section))
+        Return dxf.Remove(start, dxf.IndexOf(Pairs(0, "ENDSEC"), start) + Pairs(0, "ENDSEC").Length - start)
+    End Function
+
+    ''' <summary>A BLOCK record with handle h, its entities and its ENDBLK; with markers False, no subclass markers.</summary>
+    Friend Function Block(ByVal name As String, ByVal h As Integer, ByVal entities As String, Optional ByVal markers As Boolean = True) As String
+        Dim marker = Function(m As String) If(markers, Pairs(100, m), "")
+        Return Pairs(0, "BLOCK", 5, h.ToString("X")) & marker("AcDbEntity") & Pairs(8, "0") & marker("AcDbBlockBegin") &
+               Pairs(2, name, 70, "0", 10, "0.0", 20, "0.0", 30, "0.0", 3, name) & entities &
+               Pairs(0, "ENDBLK", 5, (h + 1).ToString("X")) & marker("AcDbEntity") & Pairs(8, "0") & marker("AcDbBlockEnd")
     End Function
 
     ''' <summary>Group code and value pairs, as "code", "value", ...</summary>

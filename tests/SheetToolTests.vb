@@ -48,6 +48,18 @@ Public Class SheetToolTests
     End Sub
 
     <Fact>
+    Public Sub ResetLeavesOnlyTheTemplatesPictures()
+        Dim ws = Sheet("延長距離")
+        Dim template = Sheet("延長距離（原本）")
+        ws.Shapes.Single().Top = 800
+        Show(4)
+
+        Assert.Empty(Answering(Sub() Click("シートのリセット")))
+
+        Assert.Equal(template.Shapes.Select(Function(s) (s.Left, s.Top)), ws.Shapes.Select(Function(s) (s.Left, s.Top)))
+    End Sub
+
+    <Fact>
     Public Sub ResetOnAnotherSheetChangesNothing()
         Dim template = Sheet("画層変換（原本）")
         template.Cells(3, 2).Value = "note"

@@ -140,19 +140,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ''' <summary>
-        ''' Deletes the cells, shifting the others up (a range wider than tall) or left; pictures
-        ''' that stand in the range go with them, as pictures that move and size with cells do.
-        ''' </summary>
-        Public Sub Delete()
-            For Each shape As Shape In Sheet.Shapes
-                If Xl.Contains(shape.Picture.TopLeftCell) Then shape.Delete()
-            Next
-            If Xl.RowCount() > Xl.ColumnCount() Then
-                Xl.Delete(XLShiftDeletedCells.ShiftCellsLeft)
-            Else
-                Xl.Delete(XLShiftDeletedCells.ShiftCellsUp)
-            End If
+        ''' <summary>Clears the cells' values and formats; no cell moves and no picture goes.</summary>
+        Public Sub Clear()
+            Xl.Clear()
         End Sub
 
         Public Sub Copy()
