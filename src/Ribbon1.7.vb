@@ -106,9 +106,9 @@ Partial Public Class Ribbon1
 
         For ii = 1 To jj
             For i = JLa(ii) To JLe(ii)
-                ' The group-5 value (the handle in DXF), not the group-2 name, is the key used to
-                ' pair target and source records below.
-                If LAA1(i) = "  5" Then
+                ' The group-2 value, the layer name, is the key used to pair target and source
+                ' records below; handles differ between separately saved drawings.
+                If LAA1(i) = "  2" Then
                     g_Buff(ii) = LAA2(i)
                     Exit For
                 End If
@@ -166,7 +166,7 @@ Partial Public Class Ribbon1
 
         For ii = 1 To BLay
             For i = BLa(ii) To BLe(ii)
-                If BLA1(i) = "  5" Then
+                If BLA1(i) = "  2" Then
                     k_Buff(ii) = BLA2(i)
                     Exit For
                 End If
@@ -258,7 +258,7 @@ Partial Public Class Ribbon1
                     Next n
                 End If
             Else
-                ' Target records whose group-5 value has no match in the source are recoloured
+                ' Target records whose name has no match in the source are recoloured
                 ' like unchanged ones.
                 For n = gg To hh
                     If LAA1(n) = "  2" And UCase(LAA2(n)) = "DEFPOINTS" Then
@@ -364,7 +364,7 @@ Partial Public Class Ribbon1
             Next n
         Next ii
         For m = 1 To BLay
-            ' Source records whose group-5 value also occurs in the target were set to 0 above and
+            ' Source records whose name also occurs in the target were set to 0 above and
             ' are skipped, so they are not written twice.
             If k_Move(m) = -1 Then
                 gg = BLa(m)

@@ -233,7 +233,7 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub RevisionJobTakesBlocksByTheirOwnNamesAndReportsDrawingsItCannotRead()
+    Public Sub RevisionJobPairsLayersAndBlocksByNameAndReportsDrawingsItCannotRead()
         Dim dir As String = NewFolder()
         Dim line = Pairs(0, "LINE", 5, "60", 8, "0", 10, "0.0", 20, "0.0", 30, "0.0", 11, "1.0", 21, "0.0", 31, "0.0")
         Dim dimension = Pairs(0, "DIMENSION", 5, "52", 8, "0", 2, "*D2", 10, "0.0", 20, "0.0", 30, "0.0", 1, "<>", 70, "32")
@@ -256,6 +256,11 @@ Public Class RuleTests
             File.WriteAllText(ws.Cells(c.Item1, 5).Value, c.Item3)
         Next
 
+        ' The same layers under other handles.
+        File.WriteAllText(Path.Combine(dir, "NEW16.DXF"), Dxf({"0", "WALL"}, line))
+        File.WriteAllText(Path.Combine(dir, "OLD16.DXF"), Dxf({"0", "WALL"}, line).Replace(Pairs(5, "11", 2, "WALL"), Pairs(5, "31", 2, "WALL")))
+        ws.Cells(16, 2).Value = Path.Combine(dir, "NEW16.DXF") : ws.Cells(16, 5).Value = Path.Combine(dir, "OLD16.DXF")
+
         Dim boxes = Run("修正箇所")
 
         Assert.Equal(3, boxes.Count)
@@ -266,6 +271,8 @@ Public Class RuleTests
             Assert.Contains(Pairs(2, "OLDB"), r)
             Assert.Equal(1, r.Split({Pairs(2, "*Model_Space")}, StringSplitOptions.None).Length - 1)
         Next
+        Dim layers = File.ReadAllText(Path.Combine(dir, "NEW16_ARev.DXF"))
+        Assert.Equal({1, 1, 1}, {"WALL", "WALL_DEL", "WALL_ADD"}.Select(Function(n) layers.Split({Pairs(2, n)}, StringSplitOptions.None).Length - 1))
     End Sub
 
 End Class
