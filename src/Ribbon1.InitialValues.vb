@@ -32,12 +32,12 @@ Partial Public Class Ribbon1
         ' The ClaS1 calls reset the name, keyword and colour arrays alongside their counters. Keep
         ' each counter and its array reset together, so the count never describes entries left
         ' over from an earlier run.
-        ClaS1(sNLay, 8, "")
-        ClaS1(sCNLay, 8, "")
+        ClaS1(sNLay, MaxLay_Lay, "")
+        ClaS1(sCNLay, MaxLay_Lay, "")
         nKwd = 0
-        ClaS1(sKwd, 9, "")
+        ClaS1(sKwd, MaxKwd_Mat, "")
         ndLay = 0
-        ClaS1(sNdLay, 2, "")
+        ClaS1(sNdLay, MaxLay_Dis, "")
         Htd = 0
         ClaS1(sColor, 2, "")
         ' ACADVER, AUNIT and HANDSEED start at zero. A run that never assigns them keeps these

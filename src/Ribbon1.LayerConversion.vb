@@ -13,7 +13,7 @@ Partial Public Class Ribbon1
     '各行のバッファー
     Private Sub AnsPath_Lay(ByVal iRow As Integer)
         Dim oWS As Excel.Worksheet
-        Dim iDCNLay(8) As Integer
+        Dim iDCNLay(MaxLay_Lay) As Integer
         Dim iFlg As Integer
 
         Try

@@ -34,7 +34,7 @@ Partial Public Class Ribbon1
         ' Before/after layer pairs are in rows 5-12, columns B and C. Names are upper-cased, so
         ' the checks ignore case.
         If iPss = "画層変換" Then
-            For iW1 = 1 To 8        'Layer変換
+            For iW1 = 1 To MaxLay_Lay        'Layer変換
                 IRow = iW1 + 4
                 sWk(1) = UCase(Trim(xlsWs.Cells(IRow, 2).Value))
                 sWk(2) = UCase(Trim(xlsWs.Cells(IRow, 3).Value))
@@ -96,7 +96,7 @@ Partial Public Class Ribbon1
         ElseIf iPss = "材料出力" Then
             ' Keywords are in row 6, columns C to K, and are compared case-sensitively. Errors are
             ' written to column 12.
-            For iW1 = 1 To 9        'キーワード
+            For iW1 = 1 To MaxKwd_Mat        'キーワード
                 Jx = iW1 + 2
                 sWk(1) = Trim(xlsWs.Cells(6, Jx).Value)
                 If Not sWk(1) = "" Then     'キーワード入力
@@ -201,7 +201,7 @@ Partial Public Class Ribbon1
             iRowRev = 30      '次回印字開始行
 
         ElseIf iPss = "延長距離" Then '延長距離
-            For iW1 = 1 To 2        '画層名
+            For iW1 = 1 To MaxLay_Dis        '画層名
                 IRow = iW1 + 4
                 sWk(1) = Trim(xlsWs.Cells(IRow, 2).Value)
                 If sWk(1) = "" Then      '空行

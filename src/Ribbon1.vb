@@ -324,16 +324,16 @@ Partial Public Class Ribbon1
     '' 画層変換シートから生成された　画層名称　
     Dim nlLay As Integer                    '画層数 （基本の6種の他に2ヶ所空欄がある)
     ''' <summary>
-    ''' 0 To 8 gives nine slots, one more than MaxLay_Lay (8).
+    ''' 0 To MaxLay_Lay gives nine slots, one more than MaxLay_Lay (8).
     ''' </summary>
-    Dim sNLay(0 To 8) As String '画層名称(0-5:変換前画層　6,7：変換後画層) 
-    Dim sCNLay(0 To 8) As String '起動時に変換前レイヤとセル値がDXFファイルにあれば表示色を入れる 
+    Dim sNLay(0 To MaxLay_Lay) As String '画層名称(0-5:変換前画層　6,7：変換後画層) 
+    Dim sCNLay(0 To MaxLay_Lay) As String '起動時に変換前レイヤとセル値がDXFファイルにあれば表示色を入れる 
     ''材料出力シートから生成された　キーワード
     Dim nKwd As Integer                     'キーワード数
     ''' <summary>
-    ''' 0 To 9 gives ten slots for MaxKwd_Mat (9) keywords.
+    ''' 0 To MaxKwd_Mat gives ten slots for MaxKwd_Mat (9) keywords.
     ''' </summary>
-    Dim sKwd(0 To 9) As String '最大9種
+    Dim sKwd(0 To MaxKwd_Mat) As String '最大9種
     Dim iRowMatOut As Integer = 0   '材料出力シート出力行
 
     ''延長距離シートから生成された　レイヤ名称　
@@ -341,7 +341,7 @@ Partial Public Class Ribbon1
     ''' <summary>
     ''' Three slots: MaxLay_Dis (2) distance layers plus the generated layer.
     ''' </summary>
-    Dim sNdLay(0 To 2) As String '画層名称(0-1:距離レイヤ　2：勝手に生成されたレイヤ)。
+    Dim sNdLay(0 To MaxLay_Dis) As String '画層名称(0-1:距離レイヤ　2：勝手に生成されたレイヤ)。
     Dim iRowDisOut  As Integer = 0  '延長距離シート出力行
     Dim Htd As Double       '文字高さ
 
