@@ -90,7 +90,7 @@ Partial Public Class Ribbon1
         Rdxf(17) = 127 : Gdxf(17) = 63 : Bdxf(17) = 63        '17    127   63   63
         Rdxf(18) = 76 : Gdxf(18) = 0 : Bdxf(18) = 0        '18     76    0    0
         Rdxf(19) = 76 : Gdxf(19) = 38 : Bdxf(19) = 38        '19     76   38   38
-        Rdxf(MaxDxfFile) = 255 : Gdxf(MaxDxfFile) = 63 : Bdxf(MaxDxfFile) = 0        '20    255   63    0
+        Rdxf(20) = 255 : Gdxf(20) = 63 : Bdxf(20) = 0        '20    255   63    0
         Rdxf(21) = 255 : Gdxf(21) = 159 : Bdxf(21) = 127        '21    255  159  127
         ' The same darkening applies to mixed hues. Every channel of the full colour is scaled in
         ' proportion: 22 is 204,51,0, which is 80 percent of 255,63,0 with fractions dropped.

@@ -78,8 +78,8 @@ Partial Public Class Ribbon1
             Next Ix
             iNumEntries += 1
             If iNumEntries > MaxEntry Then
-                ' The entry lists grow by MaxDxfFile (20) slots past the first 200.
-                MaxEntry += MaxDxfFile
+                ' The entry lists grow by 20 slots past the first 200.
+                MaxEntry += 20
                 ReDim Preserve IStart(MaxEntry)
                 ReDim Preserve IEnd(MaxEntry)
             End If
@@ -258,7 +258,7 @@ Partial Public Class Ribbon1
             Next Ix
             iNumEntries += 1
             If iNumEntries > MaxEntry Then
-                MaxEntry += MaxDxfFile
+                MaxEntry += 20
                 ReDim Preserve IStart(MaxEntry)
                 ReDim Preserve IEnd(MaxEntry)
             End If

@@ -5,7 +5,7 @@ Partial Public Class Ribbon1
     Inherits RibbonBase
 
     ''' <summary>
-    ''' Also the growth step for the per-record arrays, so 200 slots become 220, then 240.
+    ''' The most DXF files a sheet lists, and the number of list rows each job reads.
     ''' </summary>
     Private Const MaxDxfFile As Integer = 20
     '保存色指定
@@ -93,7 +93,7 @@ Partial Public Class Ribbon1
 
             jj = jj + 1
             If jj > LayCnt Then
-                LayCnt = LayCnt + MaxDxfFile
+                LayCnt = LayCnt + 20
                 ReDim Preserve JLa(LayCnt), JLe(LayCnt), g_Buff(LayCnt), KLa(LayCnt)
             End If
             JLa(jj) = gg
@@ -153,7 +153,7 @@ Partial Public Class Ribbon1
 
             BLay = BLay + 1
             If BLay > BLayCnt Then
-                BLayCnt = BLayCnt + MaxDxfFile
+                BLayCnt = BLayCnt + 20
                 ReDim Preserve BLa(BLayCnt), BLe(BLayCnt), k_Buff(BLayCnt), k_Move(BLayCnt)
             End If
             BLa(BLay) = gg

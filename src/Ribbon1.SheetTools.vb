@@ -121,9 +121,7 @@ Partial Public Class Ribbon1
             oRange = oSheet.Range("A1:A1")
             oRange.ColumnWidth = 2
             oRange = oSheet.Range("B1:B1")
-            ' MaxDxfFile is also used as a column width, so changing the file limit also changes
-            ' the width of column B and the other file-name columns.
-            oRange.ColumnWidth = MaxDxfFile
+            oRange.ColumnWidth = 20
             oRange = oSheet.Range("A2:A2")
             oRange.RowHeight = 60
 
@@ -133,9 +131,9 @@ Partial Public Class Ribbon1
                 iRowLay = 0
                 nFileLay = 0
                 oRange = oSheet.Range("C1:C1")
-                oRange.ColumnWidth = MaxDxfFile
+                oRange.ColumnWidth = 20
                 oRange = oSheet.Range("E1:F1")
-                oRange.ColumnWidth = MaxDxfFile
+                oRange.ColumnWidth = 20
                 oRange = oSheet.Range("A4:A4")
                 oRange.RowHeight = 35
                 oRange = oSheet.Range("A15: A15")
@@ -151,9 +149,9 @@ Partial Public Class Ribbon1
                 nFileRev = 0
                 nFileRevOld = 0
                 oRange = oSheet.Range("F1:F1")
-                oRange.ColumnWidth = MaxDxfFile
+                oRange.ColumnWidth = 20
                 oRange = oSheet.Range("G1:G1")
-                oRange.ColumnWidth = MaxDxfFile
+                oRange.ColumnWidth = 20
                 oRange = oSheet.Range("A6:A7")
                 oRange.RowHeight = 30
                 oRange = oSheet.Range("A10: A10")
@@ -162,14 +160,14 @@ Partial Public Class Ribbon1
                 iRowDis = 0
                 nFileDis = 0
                 oRange = oSheet.Range("F1:F1")
-                oRange.ColumnWidth = MaxDxfFile
+                oRange.ColumnWidth = 20
                 oRange = oSheet.Range("A16: A16")
                 oRange.RowHeight = 35
             ElseIf iPss = "寸法上書" Then
                 iRowInp = 0
                 nFileInp = 0
                 oRange = oSheet.Range("F1:F1")
-                oRange.ColumnWidth = MaxDxfFile
+                oRange.ColumnWidth = 20
                 oRange = oSheet.Range("A11: A11")
                 oRange.RowHeight = 35
             End If
