@@ -10,33 +10,33 @@ Partial Public Class Ribbon1
     Private Sub CompEnt8_Mat()
 
         Dim i, j, j1, j4, k As Integer
-        Dim iGy, iLineCount, iLineMax, iEntMax, i1, i1Mat As Integer
-        Dim SandKeyMat As String
-        Dim LookMeto As String
+        Dim iGy, iEntCount, iLineMax, iEntMax, i1, i1Mat As Integer
+        Dim sDefGrade As String
+        Dim sEntText As String
         Dim Sh1 As Excel.Worksheet
         Dim SS As System.IO.StreamReader
         Dim SW As System.IO.StreamWriter
         Dim sIn() As String
-        Dim A_Addr() As String
-        Dim LineCountAddr() As Integer
-        Dim LineEndAddr() As Integer
-        Dim MatLineOut(10) As String
-        Dim B_Matarray(,) As String
-        Dim iRow As Integer
+        Dim sInVal() As String
+        Dim iEntStart() As Integer
+        Dim iEntEnd() As Integer
+        Dim sItem(10) As String
+        Dim sMatTable(,) As String
+        Dim iMatMax As Integer
 
-        iRow = 1000
-        ReDim B_Matarray(11, 1000)
+        iMatMax = 1000
+        ReDim sMatTable(11, 1000)
         iLineMax = 100000 : iEntMax = 10000
         ReDim sIn(0 To 100000)
-        ReDim A_Addr(0 To 100000)
-        ReDim LineCountAddr(0 To 10000)
-        ReDim LineEndAddr(0 To 10000)
+        ReDim sInVal(0 To 100000)
+        ReDim iEntStart(0 To 10000)
+        ReDim iEntEnd(0 To 10000)
 
         Sh1 = Globals.ThisWorkbook.Application.ActiveSheet 'ActiveSheet
 
-        ' SandKeyMat starts empty, so when no note qualifies, padded PL rows get an empty slot 7.
+        ' sDefGrade starts empty, so when no note qualifies, padded PL rows get an empty slot 7.
         i1Mat = 0
-        SandKeyMat = ""
+        sDefGrade = ""
         ' The reader takes its encoding from a byte order mark and otherwise uses UTF-8, and the
         ' writer writes UTF-8.
         SS = New System.IO.StreamReader(sWPath)
@@ -57,12 +57,12 @@ Partial Public Class Ribbon1
             i1 = i1 + 1
             If i1 > iLineMax Then
                 iLineMax = iLineMax + 10000
-                ReDim Preserve sIn(0 To iLineMax), A_Addr(0 To iLineMax)
+                ReDim Preserve sIn(0 To iLineMax), sInVal(0 To iLineMax)
             End If
             sIn(i1) = SS.ReadLine()
-            A_Addr(i1) = SS.ReadLine()
-        Loop Until sIn(i1) = "  0" And A_Addr(i1) = "ENDSEC"
-        iLineCount = 0
+            sInVal(i1) = SS.ReadLine()
+        Loop Until sIn(i1) = "  0" And sInVal(i1) = "ENDSEC"
+        iEntCount = 0
         j1 = 1
         Do
             ' An entity runs from its group 0 pair to the pair just before the next group 0. The
@@ -74,82 +74,82 @@ Partial Public Class Ribbon1
                     Exit For
                 End If
             Next
-            iLineCount = iLineCount + 1
-            If iLineCount > iEntMax Then
+            iEntCount = iEntCount + 1
+            If iEntCount > iEntMax Then
                 iEntMax = iEntMax + 1000
-                ReDim Preserve LineCountAddr(0 To iEntMax), LineEndAddr(0 To iEntMax)
+                ReDim Preserve iEntStart(0 To iEntMax), iEntEnd(0 To iEntMax)
             End If
-            LineCountAddr(iLineCount) = j1
-            LineEndAddr(iLineCount) = j4
+            iEntStart(iEntCount) = j1
+            iEntEnd(iEntCount) = j4
             j1 = j4 + 1
         Loop Until j1 >= i1
-        For i = 1 To iLineCount
-            j1 = LineCountAddr(i)
-            j4 = LineEndAddr(i)
-            If A_Addr(j1) = "TEXT" Or A_Addr(j1) = "MTEXT" Then
-                LookMeto = ""
+        For i = 1 To iEntCount
+            j1 = iEntStart(i)
+            j4 = iEntEnd(i)
+            If sInVal(j1) = "TEXT" Or sInVal(j1) = "MTEXT" Then
+                sEntText = ""
                 ' Only TEXT and MTEXT entities are searched. Their group 1 and 3 values are joined
                 ' in file order before the keyword tests.
                 For k = j1 To j4
                     If sIn(k) = "  3" Or sIn(k) = "  1" Then
-                        LookMeto = LookMeto & A_Addr(k)
+                        sEntText = sEntText & sInVal(k)
                     End If
                 Next
-                ' Each qualifying note overwrites SandKeyMat, so the grade from the last such note
+                ' Each qualifying note overwrites sDefGrade, so the grade from the last such note
                 ' in the file goes to every PL row written below. Within one note, SMA400AW wins
                 ' over SM400A, which wins over SS400.
-                If InStr(LookMeto, "特記") <> 0 AndAlso (InStr(LookMeto, "無") <> 0 Or InStr(LookMeto, "な") <> 0) AndAlso InStr(LookMeto, "材質") <> 0 Then
-                    If InStr(LookMeto, "SS400") <> 0 Then
-                        SandKeyMat = "SS400"
+                If InStr(sEntText, "特記") <> 0 AndAlso (InStr(sEntText, "無") <> 0 Or InStr(sEntText, "な") <> 0) AndAlso InStr(sEntText, "材質") <> 0 Then
+                    If InStr(sEntText, "SS400") <> 0 Then
+                        sDefGrade = "SS400"
                     End If
-                    If InStr(LookMeto, "SM400A") <> 0 Then
-                        SandKeyMat = "SM400A"
+                    If InStr(sEntText, "SM400A") <> 0 Then
+                        sDefGrade = "SM400A"
                     End If
-                    If InStr(LookMeto, "SMA400AW") <> 0 Then
-                        SandKeyMat = "SMA400AW"
+                    If InStr(sEntText, "SMA400AW") <> 0 Then
+                        sDefGrade = "SMA400AW"
                     End If
                 End If
-                ' iGy is the count of entries GetMat placed in MatLineOut(1..iGy). Zero means the
+                ' iGy is the count of entries GetMat placed in sItem(1..iGy). Zero means the
                 ' text entity is copied unchanged.
-                GetMat(LookMeto, iGy, MatLineOut)
+                GetMat(sEntText, iGy, sItem)
                 If iGy = 0 Then
                     For k = j1 To j4
                         SW.WriteLine(sIn(k))
-                        SW.WriteLine(A_Addr(k))
+                        SW.WriteLine(sInVal(k))
                     Next
                 Else
                     For k = j1 To j4
                         ' Group 62 is the colour number, and 256 makes the entity follow its
                         ' layer's colour.
                         If sIn(k) = " 62" Then
-                            A_Addr(k) = "   256"
+                            sInVal(k) = "   256"
                         ElseIf sIn(k) = "  8" Then
                             ' The entity moves to a layer named after its own plus IDXF, and the
                             ' name is trimmed first to leave room for the suffix.
-                            TrimLayerName(A_Addr(k))
-                            A_Addr(k) += "IDXF"
+                            TrimLayerName(sInVal(k))
+                            sInVal(k) += "IDXF"
                         End If
                         SW.WriteLine(sIn(k))
-                        SW.WriteLine(A_Addr(k))
+                        SW.WriteLine(sInVal(k))
                     Next
                     i1Mat = i1Mat + 1
-                    If i1Mat > iRow Then
-                        iRow = iRow + 100
+                    If i1Mat > iMatMax Then
+                        iMatMax = iMatMax + 100
                         ' ReDim Preserve can only change the last dimension, so the row index of
-                        ' B_Matarray is the second subscript.
-                        ReDim Preserve B_Matarray(11, iRow)
+                        ' sMatTable is the second subscript.
+                        ReDim Preserve sMatTable(11, iMatMax)
                     End If
                     ' Slot 0 holds the entry count, stored as text and read back as a number
                     ' below.
-                    B_Matarray(0, i1Mat) = iGy
+                    sMatTable(0, i1Mat) = iGy
                     For j = 1 To iGy
-                        B_Matarray(j, i1Mat) = MatLineOut(j)
+                        sMatTable(j, i1Mat) = sItem(j)
                     Next
                 End If
             Else
                 For k = j1 To j4
                     SW.WriteLine(sIn(k))
-                    SW.WriteLine(A_Addr(k))
+                    SW.WriteLine(sInVal(k))
                 Next
             End If
         Next
@@ -173,22 +173,22 @@ Partial Public Class Ribbon1
             ' still shorter than 7 is padded to 7, with the grade in slot 7, which lands in column
             ' I. Example: iGy = 4 gives entries in slots 1, 3, 4 and 5, slot 6 empty and the grade
             ' in slot 7. iGy + 1 must not exceed 11.
-            If B_Matarray(2, i) = "PL" Then
-                iGy = B_Matarray(0, i)
+            If sMatTable(2, i) = "PL" Then
+                iGy = sMatTable(0, i)
                 For j = 1 To iGy
-                    MatLineOut(j) = B_Matarray(j, i)
+                    sItem(j) = sMatTable(j, i)
                 Next
                 For j = 3 To iGy + 1
-                    B_Matarray(j, i) = MatLineOut(j - 1)
+                    sMatTable(j, i) = sItem(j - 1)
                 Next
-                B_Matarray(0, i) = iGy + 1 : B_Matarray(2, i) = ""
-                If B_Matarray(0, i) < 7 Then
-                    B_Matarray(7, i) = SandKeyMat
-                    B_Matarray(0, i) = 7
+                sMatTable(0, i) = iGy + 1 : sMatTable(2, i) = ""
+                If sMatTable(0, i) < 7 Then
+                    sMatTable(7, i) = sDefGrade
+                    sMatTable(0, i) = 7
                 End If
             End If
-            For j = 1 To B_Matarray(0, i)
-                Sh1.Cells(iRowMatOut, 2 + j).Value = B_Matarray(j, i)
+            For j = 1 To sMatTable(0, i)
+                Sh1.Cells(iRowMatOut, 2 + j).Value = sMatTable(j, i)
             Next
         Next
     End Sub
@@ -200,32 +200,32 @@ Partial Public Class Ribbon1
     Private Sub CompEntJ_Mat() '全角
 
         Dim i, j, j1, j4, k As Integer
-        Dim iGy, iLineCount, iLineMax, iEntMax, i1, i1Mat As Integer
-        Dim SandKeyMat As String
-        Dim LookMeto As String
+        Dim iGy, iEntCount, iLineMax, iEntMax, i1, i1Mat As Integer
+        Dim sDefGrade As String
+        Dim sEntText As String
         Dim Sh1 As Excel.Worksheet
         Dim SS As System.IO.StreamReader
         Dim SW As System.IO.StreamWriter
         Dim sIn() As String
-        Dim A_Addr() As String
-        Dim LineCountAddr() As Integer
-        Dim LineEndAddr() As Integer
-        Dim MatLineOut(10) As String
-        Dim B_Matarray(,) As String
-        Dim iRow As Integer
+        Dim sInVal() As String
+        Dim iEntStart() As Integer
+        Dim iEntEnd() As Integer
+        Dim sItem(10) As String
+        Dim sMatTable(,) As String
+        Dim iMatMax As Integer
 
-        iRow = 1000
-        ReDim B_Matarray(11, 1000)
+        iMatMax = 1000
+        ReDim sMatTable(11, 1000)
         iLineMax = 200000 : iEntMax = 10000
         ReDim sIn(200000)
-        ReDim A_Addr(200000)
-        ReDim LineCountAddr(10000)
-        ReDim LineEndAddr(10000)
+        ReDim sInVal(200000)
+        ReDim iEntStart(10000)
+        ReDim iEntEnd(10000)
 
         Sh1 = Globals.ThisWorkbook.Application.ActiveSheet 'ActiveSheet
 
         i1Mat = 0
-        SandKeyMat = ""
+        sDefGrade = ""
         SS = New System.IO.StreamReader(sWPath, System.Text.Encoding.GetEncoding("shift_jis"))
         SW = New System.IO.StreamWriter(sAnsPath, False, System.Text.Encoding.GetEncoding("shift_jis"))
         Do
@@ -239,12 +239,12 @@ Partial Public Class Ribbon1
             i1 = i1 + 1
             If i1 > iLineMax Then
                 iLineMax = iLineMax + 10000
-                ReDim Preserve sIn(iLineMax), A_Addr(iLineMax)
+                ReDim Preserve sIn(iLineMax), sInVal(iLineMax)
             End If
             sIn(i1) = SS.ReadLine()
-            A_Addr(i1) = SS.ReadLine()
-        Loop Until sIn(i1) = "  0" And A_Addr(i1) = "ENDSEC"
-        iLineCount = 0
+            sInVal(i1) = SS.ReadLine()
+        Loop Until sIn(i1) = "  0" And sInVal(i1) = "ENDSEC"
+        iEntCount = 0
         j1 = 1
         Do
             For i = j1 + 1 To i1
@@ -253,67 +253,67 @@ Partial Public Class Ribbon1
                     Exit For
                 End If
             Next
-            iLineCount = iLineCount + 1
-            If iLineCount > iEntMax Then
+            iEntCount = iEntCount + 1
+            If iEntCount > iEntMax Then
                 iEntMax = iEntMax + 1000
-                ReDim Preserve LineCountAddr(iEntMax), LineEndAddr(iEntMax)
+                ReDim Preserve iEntStart(iEntMax), iEntEnd(iEntMax)
             End If
-            LineCountAddr(iLineCount) = j1
-            LineEndAddr(iLineCount) = j4
+            iEntStart(iEntCount) = j1
+            iEntEnd(iEntCount) = j4
             j1 = j4 + 1
         Loop Until j1 >= i1
-        For i = 1 To iLineCount
-            j1 = LineCountAddr(i)
-            j4 = LineEndAddr(i)
-            If A_Addr(j1) = "TEXT" Or A_Addr(j1) = "MTEXT" Then
-                LookMeto = ""
+        For i = 1 To iEntCount
+            j1 = iEntStart(i)
+            j4 = iEntEnd(i)
+            If sInVal(j1) = "TEXT" Or sInVal(j1) = "MTEXT" Then
+                sEntText = ""
                 For k = j1 To j4
                     If sIn(k) = "  3" Or sIn(k) = "  1" Then
-                        LookMeto = LookMeto & A_Addr(k)
+                        sEntText = sEntText & sInVal(k)
                     End If
                 Next
-                If InStr(LookMeto, "特記") <> 0 AndAlso (InStr(LookMeto, "無") <> 0 Or InStr(LookMeto, "な") <> 0) AndAlso InStr(LookMeto, "材質") <> 0 Then
-                    If InStr(LookMeto, "SS400") <> 0 Then
-                        SandKeyMat = "SS400"
+                If InStr(sEntText, "特記") <> 0 AndAlso (InStr(sEntText, "無") <> 0 Or InStr(sEntText, "な") <> 0) AndAlso InStr(sEntText, "材質") <> 0 Then
+                    If InStr(sEntText, "SS400") <> 0 Then
+                        sDefGrade = "SS400"
                     End If
-                    If InStr(LookMeto, "SM400A") <> 0 Then
-                        SandKeyMat = "SM400A"
+                    If InStr(sEntText, "SM400A") <> 0 Then
+                        sDefGrade = "SM400A"
                     End If
-                    If InStr(LookMeto, "SMA400AW") <> 0 Then
-                        SandKeyMat = "SMA400AW"
+                    If InStr(sEntText, "SMA400AW") <> 0 Then
+                        sDefGrade = "SMA400AW"
                     End If
                 End If
-                GetMat(LookMeto, iGy, MatLineOut)
+                GetMat(sEntText, iGy, sItem)
                 If iGy = 0 Then
                     For k = j1 To j4
                         SW.WriteLine(sIn(k))
-                        SW.WriteLine(A_Addr(k))
+                        SW.WriteLine(sInVal(k))
                     Next
                 Else
                     For k = j1 To j4
                         If sIn(k) = " 62" Then
-                            A_Addr(k) = "   256"
+                            sInVal(k) = "   256"
                         ElseIf sIn(k) = "  8" Then
-                            TrimLayerName(A_Addr(k))
-                            A_Addr(k) += "IDXF"
+                            TrimLayerName(sInVal(k))
+                            sInVal(k) += "IDXF"
                         End If
                         SW.WriteLine(sIn(k))
-                        SW.WriteLine(A_Addr(k))
+                        SW.WriteLine(sInVal(k))
                     Next
                     i1Mat = i1Mat + 1
-                    If i1Mat > iRow Then
-                        iRow = iRow + 100
-                        ReDim Preserve B_Matarray(11, iRow)
+                    If i1Mat > iMatMax Then
+                        iMatMax = iMatMax + 100
+                        ReDim Preserve sMatTable(11, iMatMax)
                     End If
-                    B_Matarray(0, i1Mat) = iGy
+                    sMatTable(0, i1Mat) = iGy
                     For j = 1 To iGy
-                        B_Matarray(j, i1Mat) = MatLineOut(j)
+                        sMatTable(j, i1Mat) = sItem(j)
                     Next
                 End If
             Else
                 For k = j1 To j4
                     SW.WriteLine(sIn(k))
-                    SW.WriteLine(A_Addr(k))
+                    SW.WriteLine(sInVal(k))
                 Next
             End If
         Next
@@ -329,22 +329,22 @@ Partial Public Class Ribbon1
 
         For i = 1 To i1Mat
             iRowMatOut = iRowMatOut + 1
-            If B_Matarray(2, i) = "PL" Then
-                iGy = B_Matarray(0, i)
+            If sMatTable(2, i) = "PL" Then
+                iGy = sMatTable(0, i)
                 For j = 1 To iGy
-                    MatLineOut(j) = B_Matarray(j, i)
+                    sItem(j) = sMatTable(j, i)
                 Next
                 For j = 3 To iGy + 1
-                    B_Matarray(j, i) = MatLineOut(j - 1)
+                    sMatTable(j, i) = sItem(j - 1)
                 Next
-                B_Matarray(0, i) = iGy + 1 : B_Matarray(2, i) = ""
-                If B_Matarray(0, i) < 7 Then
-                    B_Matarray(7, i) = SandKeyMat
-                    B_Matarray(0, i) = 7
+                sMatTable(0, i) = iGy + 1 : sMatTable(2, i) = ""
+                If sMatTable(0, i) < 7 Then
+                    sMatTable(7, i) = sDefGrade
+                    sMatTable(0, i) = 7
                 End If
             End If
-            For j = 1 To B_Matarray(0, i)
-                Sh1.Cells(iRowMatOut, 2 + j).Value = B_Matarray(j, i)
+            For j = 1 To sMatTable(0, i)
+                Sh1.Cells(iRowMatOut, 2 + j).Value = sMatTable(j, i)
             Next
         Next
     End Sub
