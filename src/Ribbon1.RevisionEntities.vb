@@ -8,8 +8,8 @@ Partial Public Class Ribbon1
 
     Private Sub CompEnt8_Rev()
         Dim LENum As Integer
-        Dim iEntNum As Integer = 200000
-        Dim doldNum As Integer
+        Dim iPairMax As Integer = 200000
+        Dim EntNum As Integer
         Dim Varbuf1(200000), Varbuf2(200000) As String
         Dim j As Integer
         Dim xStart(10000) As Integer
@@ -18,24 +18,24 @@ Partial Public Class Ribbon1
         Dim n As Integer
         Dim o As Integer
         Dim xEnt(10000), xold(10000) As Integer
-        Dim LNum As Integer = 200000
+        Dim oPairMax As Integer = 200000
         Dim oEntNum As Integer
         Dim oldBuf1(200000), oldBuf2(200000) As String
         Dim p As Integer
         Dim xoStart(10000) As Integer
         Dim xoEnd(10000) As Integer
-        Dim EntryLay(10000) As String
-        Dim oEntryLay(10000) As String
+        Dim sHandle(10000) As String
+        Dim oHandle(10000) As String
         Dim u As Integer
         Dim v As Integer
         Dim sValue1, sValue2 As Double
         Dim Keta As Integer
-        Dim LLNa1, LLAtt1, LLCI1, LLMltxt1, LLmTxtSF1 As String
-        Dim LLNa2, LLAtt2, LLCI2, LLMltxt2, LLmTxtSF2 As String
+        Dim sLtype1, sLayer1, sLtScale1, sColorNo1, sLweight1 As String
+        Dim sLtype2, sLayer2, sLtScale2, sColorNo2, sLweight2 As String
         Dim JoinTxt1, JoinTxt2 As String
         Dim err As Integer
         Dim ie As Integer
-        Dim ExCols As Integer
+        Dim nDecVal As Integer
         Dim iNum As Integer = 10000
         Dim oNum As Integer = 10000
 
@@ -68,9 +68,9 @@ Partial Public Class Ribbon1
         LENum = 0
         Do
             LENum = LENum + 1
-            If LENum > iEntNum Then
-                iEntNum = iEntNum + 10000
-                ReDim Preserve Varbuf1(iEntNum), Varbuf2(iEntNum)
+            If LENum > iPairMax Then
+                iPairMax = iPairMax + 10000
+                ReDim Preserve Varbuf1(iPairMax), Varbuf2(iPairMax)
             End If
             Varbuf1(LENum) = streamRdr1.ReadLine
             Varbuf2(LENum) = streamRdr1.ReadLine
@@ -80,7 +80,7 @@ Partial Public Class Ribbon1
         ' before the next one. The search starts at j + 1 so that the entity's own "  0" is
         ' skipped. Because the loop stops at LENum, the closing ENDSEC pair is never treated as an
         ' entity.
-        doldNum = 0
+        EntNum = 0
         j = 1
         Do
             For n = j + 1 To LENum
@@ -89,22 +89,22 @@ Partial Public Class Ribbon1
                     Exit For
                 End If
             Next n
-            doldNum = doldNum + 1
-            If doldNum > iNum Then
+            EntNum = EntNum + 1
+            If EntNum > iNum Then
                 iNum = iNum + 1000
-                ReDim Preserve xStart(iNum), xEnd(iNum), EntryLay(iNum), xEnt(iNum)
+                ReDim Preserve xStart(iNum), xEnd(iNum), sHandle(iNum), xEnt(iNum)
             End If
-            xStart(doldNum) = j
-            xEnd(doldNum) = l
+            xStart(EntNum) = j
+            xEnd(EntNum) = l
             j = l + 1
         Loop While j < LENum
 
         ' The handle (group code 5) identifies each entity. An entity with no code 5 keeps an
         ' empty entry.
-        For n = 1 To doldNum
+        For n = 1 To EntNum
             For o = xStart(n) To xEnd(n)
                 If Varbuf1(o) = "  5" Then
-                    EntryLay(n) = Varbuf2(o)
+                    sHandle(n) = Varbuf2(o)
                     Exit For
                 End If
             Next o
@@ -120,9 +120,9 @@ Partial Public Class Ribbon1
         LENum = 0
         Do
             LENum = LENum + 1
-            If LENum > LNum Then
-                LNum = LNum + 10000
-                ReDim Preserve oldBuf1(LNum), oldBuf2(LNum)
+            If LENum > oPairMax Then
+                oPairMax = oPairMax + 10000
+                ReDim Preserve oldBuf1(oPairMax), oldBuf2(oPairMax)
             End If
             oldBuf1(LENum) = streamRdr2.ReadLine
             oldBuf2(LENum) = streamRdr2.ReadLine
@@ -140,7 +140,7 @@ Partial Public Class Ribbon1
             oEntNum = oEntNum + 1
             If oEntNum > oNum Then
                 oNum = oNum + 1000
-                ReDim Preserve xoStart(oNum), xoEnd(oNum), oEntryLay(oNum), xold(oNum)
+                ReDim Preserve xoStart(oNum), xoEnd(oNum), oHandle(oNum), xold(oNum)
             End If
             xoStart(oEntNum) = j
             xoEnd(oEntNum) = l
@@ -150,7 +150,7 @@ Partial Public Class Ribbon1
         For n = 1 To oEntNum
             For o = xoStart(n) To xoEnd(n)
                 If oldBuf1(o) = "  5" Then
-                    oEntryLay(n) = oldBuf2(o)
+                    oHandle(n) = oldBuf2(o)
                     Exit For
                 End If
             Next o
@@ -158,10 +158,10 @@ Partial Public Class Ribbon1
 
         ' After this pass xEnt(n) is 0 when the handle also exists in the old file. The output
         ' passes below treat 0 as matched and 1 as added.
-        ClaI1(xEnt, doldNum, 1)
-        For n = 1 To doldNum
+        ClaI1(xEnt, EntNum, 1)
+        For n = 1 To EntNum
             For o = 1 To oEntNum
-                If EntryLay(n) = oEntryLay(o) Then
+                If sHandle(n) = oHandle(o) Then
                     xEnt(n) = 0
                     Exit For
                 End If
@@ -172,39 +172,39 @@ Partial Public Class Ribbon1
         ' deleted.
         ClaI1(xold, oEntNum, -1)
         For o = 1 To oEntNum
-            For n = 1 To doldNum
-                If oEntryLay(o) = EntryLay(n) Then
+            For n = 1 To EntNum
+                If oHandle(o) = sHandle(n) Then
                     xold(o) = 0
                     Exit For
                 End If
             Next n
         Next o
         'Add,Del
-        For n = 1 To doldNum
+        For n = 1 To EntNum
             If xEnt(n) = 0 Then
                 ' xEnt(n) = 0 guarantees that this search finds the matching old entity, so p
                 ' indexes it when the loop exits.
                 j = xStart(n) : l = xEnd(n)
                 For p = 1 To oEntNum
-                    If EntryLay(n) = oEntryLay(p) Then
+                    If sHandle(n) = oHandle(p) Then
                         Exit For
                     End If
                 Next p
                 err = 0
                 v = xoStart(p) : u = xoEnd(p)
-                ExCols = 0
+                nDecVal = 0
                 For o = j To l
                     ' Only numeric values containing a point are compared as numbers. The k-th
                     ' such value in the new entity is paired with the k-th one in the old entity,
                     ' and both must also have the same group code. If no partner is found, the
                     ' entity counts as changed.
                     If IsNumeric(Varbuf2(o)) And InStr(Varbuf2(o), ".") Then
-                        ExCols = ExCols + 1
+                        nDecVal = nDecVal + 1
                         ie = 0
                         For p = v To u
                             If IsNumeric(oldBuf2(p)) And InStr(oldBuf2(p), ".") Then
                                 ie = ie + 1
-                                If ie = ExCols And Varbuf1(o) = oldBuf1(p) Then
+                                If ie = nDecVal And Varbuf1(o) = oldBuf1(p) Then
                                     GoTo DoCheck
                                 End If
                             End If
@@ -244,44 +244,44 @@ DoCheck:
                     err = 1
                     GoTo NoCheck
                 End If
-                LLNa1 = "" : LLAtt1 = "" : LLCI1 = "" : LLMltxt1 = "" : LLmTxtSF1 = ""
-                LLNa2 = "" : LLAtt2 = "" : LLCI2 = "" : LLMltxt2 = "" : LLmTxtSF2 = ""
+                sLtype1 = "" : sLayer1 = "" : sLtScale1 = "" : sColorNo1 = "" : sLweight1 = ""
+                sLtype2 = "" : sLayer2 = "" : sLtScale2 = "" : sColorNo2 = "" : sLweight2 = ""
                 ' These are compared as a single concatenation: linetype, layer, linetype scale,
                 ' color and lineweight. A negative color is blanked, so it compares equal to no
                 ' color at all.
                 For o = j To l
                     If Varbuf1(o) = 6 Then
-                        LLNa1 = Varbuf2(o)
+                        sLtype1 = Varbuf2(o)
                     ElseIf Varbuf1(o) = 8 Then
-                        LLAtt1 = Varbuf2(o)
+                        sLayer1 = Varbuf2(o)
                     ElseIf Varbuf1(o) = 48 Then
-                        LLCI1 = Varbuf2(o)
+                        sLtScale1 = Varbuf2(o)
                     ElseIf Varbuf1(o) = 62 Then
-                        LLMltxt1 = Varbuf2(o)
-                        If Val(LLMltxt1) < 0 Then
-                            LLMltxt1 = ""
+                        sColorNo1 = Varbuf2(o)
+                        If Val(sColorNo1) < 0 Then
+                            sColorNo1 = ""
                         End If
                     ElseIf Varbuf1(o) = 370 Then
-                        LLmTxtSF1 = Varbuf2(o)
+                        sLweight1 = Varbuf2(o)
                     End If
                 Next o
                 For p = v To u
                     If oldBuf1(p) = 6 Then
-                        LLNa2 = oldBuf2(p)
+                        sLtype2 = oldBuf2(p)
                     ElseIf oldBuf1(p) = 8 Then
-                        LLAtt2 = oldBuf2(p)
+                        sLayer2 = oldBuf2(p)
                     ElseIf oldBuf1(p) = 48 Then
-                        LLCI2 = oldBuf2(p)
+                        sLtScale2 = oldBuf2(p)
                     ElseIf oldBuf1(p) = 62 Then
-                        LLMltxt2 = oldBuf2(p)
-                        If Val(LLMltxt2) < 0 Then
-                            LLMltxt2 = ""
+                        sColorNo2 = oldBuf2(p)
+                        If Val(sColorNo2) < 0 Then
+                            sColorNo2 = ""
                         End If
                     ElseIf oldBuf1(p) = 370 Then
-                        LLmTxtSF2 = oldBuf2(p)
+                        sLweight2 = oldBuf2(p)
                     End If
                 Next p
-                If (LLNa1 & LLAtt1 & LLCI1 & LLMltxt1 & LLmTxtSF1) <> (LLNa2 & LLAtt2 & LLCI2 & LLMltxt2 & LLmTxtSF2) Then
+                If (sLtype1 & sLayer1 & sLtScale1 & sColorNo1 & sLweight1) <> (sLtype2 & sLayer2 & sLtScale2 & sColorNo2 & sLweight2) Then
                     err = 1 : GoTo NoCheck
                 End If
 NoCheck:
@@ -320,7 +320,7 @@ NoCheck:
 
         ' New entities keep their own handles. Deleted entities always get fresh handles, so the
         ' two cannot collide.
-        For n = 1 To doldNum
+        For n = 1 To EntNum
             If xEnt(n) = 1 Then
                 j = xStart(n) : l = xEnd(n)
                 For o = j To l
