@@ -380,16 +380,16 @@ Partial Public Class Ribbon1
 
         If iPss = "画層変換" Then
             If iRowLay = 0 Then Exit Sub
-            xlSheet3 = Globals.ThisWorkbook.Application.ActiveSheet
-            xlSheet3.Range("B5:C12").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet3.Range("B16:B35").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet3.Range("D5:D12").Value = ""
-            xlSheet3.Range("D16:D35").Value = ""
+            xlSheet1 = Globals.ThisWorkbook.Application.ActiveSheet
+            xlSheet1.Range("B5:C12").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet1.Range("B16:B35").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet1.Range("D5:D12").Value = ""
+            xlSheet1.Range("D16:D35").Value = ""
 
-            xlSheet3.Range("E16:E35").Value = ""
-            xlSheet3.Range("E16:E35").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet1.Range("E16:E35").Value = ""
+            xlSheet1.Range("E16:E35").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
-            shapes1 = xlSheet3.Shapes
+            shapes1 = xlSheet1.Shapes
 
             For Each shape1 In shapes1
                 ' Shapes whose names start with "Pi" are kept, and all other shapes are deleted.
@@ -398,93 +398,93 @@ Partial Public Class Ribbon1
 
         ElseIf iPss = "材料出力" Then
             If iRowMat = 0 Then Exit Sub
-            xlSheet4 = Globals.ThisWorkbook.Application.ActiveSheet
-            xlSheet4.Range("C6:K6").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet4.Range("C13:E13").Font.Color = RGB(0, 0, 0)
-            xlSheet4.Range("B17:B36").Font.Color = RGB(0, 0, 0) ' Rev1.34 
-            xlSheet4.Range("L6:L6").Value = ""
-            xlSheet4.Range("F13:F13").Value = ""
-            xlSheet4.Range("D17:D36").Value = ""
+            xlSheet2 = Globals.ThisWorkbook.Application.ActiveSheet
+            xlSheet2.Range("C6:K6").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet2.Range("C13:E13").Font.Color = RGB(0, 0, 0)
+            xlSheet2.Range("B17:B36").Font.Color = RGB(0, 0, 0) ' Rev1.34 
+            xlSheet2.Range("L6:L6").Value = ""
+            xlSheet2.Range("F13:F13").Value = ""
+            xlSheet2.Range("D17:D36").Value = ""
 
-            xlSheet4.Range("E17:E36").Value = ""
-            xlSheet4.Range("E17:E36").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet2.Range("E17:E36").Value = ""
+            xlSheet2.Range("E17:E36").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
             ' Output rows start at row 40; Str adds a leading space that Trim removes, so 55 gives
             ' "B40:L55".
             If iRowMatOut >= 40 Then
-                xlSheet4.Range("B40:L" & Trim(Str(iRowMatOut))).Value = ""
+                xlSheet2.Range("B40:L" & Trim(Str(iRowMatOut))).Value = ""
             End If
 
-            shapes1 = xlSheet4.Shapes
-            For Each shape3 In shapes1
-                If Left(shape3.Name, 2) = "Pi" Then
+            shapes1 = xlSheet2.Shapes
+            For Each shape2 In shapes1
+                If Left(shape2.Name, 2) = "Pi" Then
                     ' do nothing
                 Else
-                    shape3.Delete()
+                    shape2.Delete()
                 End If
             Next
 
         ElseIf iPss = "修正箇所" Then
             If iRowRev = 0 Then Exit Sub
-            xlSheet5 = Globals.ThisWorkbook.Application.ActiveSheet
-            xlSheet5.Range("C6:E7").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet5.Range("B11:B30").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet5.Range("E11:E30").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet3 = Globals.ThisWorkbook.Application.ActiveSheet
+            xlSheet3.Range("C6:E7").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet3.Range("B11:B30").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet3.Range("E11:E30").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
-            xlSheet5.Range("F6:F7").Value = ""
-            xlSheet5.Range("D11:D30").Value = ""
+            xlSheet3.Range("F6:F7").Value = ""
+            xlSheet3.Range("D11:D30").Value = ""
 
-            xlSheet5.Range("G11:G30").Value = ""
-            xlSheet5.Range("G11:G30").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet3.Range("G11:G30").Value = ""
+            xlSheet3.Range("G11:G30").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
-            shapes1 = xlSheet5.Shapes
-            For Each shape4 In shapes1
-                If Left(shape4.Name, 2) <> "Pi" Then shape4.Delete()
+            shapes1 = xlSheet3.Shapes
+            For Each shape3 In shapes1
+                If Left(shape3.Name, 2) <> "Pi" Then shape3.Delete()
             Next
 
         ElseIf iPss = "延長距離" Then
             If iRowDis = 0 Then Exit Sub
-            xlSheet1 = Globals.ThisWorkbook.Application.ActiveSheet
-            xlSheet1.Range("B5:B6").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet1.Range("C13:E13").Font.Color = RGB(0, 0, 0)
-            xlSheet1.Range("B17:B36").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet4 = Globals.ThisWorkbook.Application.ActiveSheet
+            xlSheet4.Range("B5:B6").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet4.Range("C13:E13").Font.Color = RGB(0, 0, 0)
+            xlSheet4.Range("B17:B36").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
-            xlSheet1.Range("F5:F5").Font.Color = RGB(0, 0, 0)
+            xlSheet4.Range("F5:F5").Font.Color = RGB(0, 0, 0)
 
-            xlSheet1.Range("C5:C6").Value = ""
-            xlSheet1.Range("F13:F13").Value = ""
-            xlSheet1.Range("D17:D36").Value = ""
+            xlSheet4.Range("C5:C6").Value = ""
+            xlSheet4.Range("F13:F13").Value = ""
+            xlSheet4.Range("D17:D36").Value = ""
 
-            xlSheet1.Range("G5:G5").Value = ""
+            xlSheet4.Range("G5:G5").Value = ""
 
-            xlSheet1.Range("E17:E36").Value = ""
-            xlSheet1.Range("E17:E36").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet4.Range("E17:E36").Value = ""
+            xlSheet4.Range("E17:E36").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
             If iRowDis >= 40 Then
-                xlSheet1.Range("B40:G" & Trim(Str(iRowDis))).Value = ""
+                xlSheet4.Range("B40:G" & Trim(Str(iRowDis))).Value = ""
             End If
 
             If iRowDisOut >= 40 Then
-                xlSheet1.Range("B40:G" & Trim(Str(iRowDisOut))).Value = ""
+                xlSheet4.Range("B40:G" & Trim(Str(iRowDisOut))).Value = ""
             End If
 
-            shapes1 = xlSheet1.Shapes
-            For Each shape2 In shapes1
-                If Left(shape2.Name, 2) <> "Pi" Then shape2.Delete()
+            shapes1 = xlSheet4.Shapes
+            For Each shape4 In shapes1
+                If Left(shape4.Name, 2) <> "Pi" Then shape4.Delete()
             Next
 
         ElseIf iPss = "寸法上書" Then
             If iRowInp = 0 Then Exit Sub
-            xlSheet2 = Globals.ThisWorkbook.Application.ActiveSheet
-            xlSheet2.Range("C8:E8").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet2.Range("B12:B31").Font.Color = RGB(0, 0, 0) ' Rev1.34
-            xlSheet2.Range("F8:F8").Value = ""
-            xlSheet2.Range("D12:D31").Value = ""
+            xlSheet5 = Globals.ThisWorkbook.Application.ActiveSheet
+            xlSheet5.Range("C8:E8").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet5.Range("B12:B31").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet5.Range("F8:F8").Value = ""
+            xlSheet5.Range("D12:D31").Value = ""
 
-            xlSheet2.Range("E12:E31").Value = ""
-            xlSheet2.Range("E12:E31").Font.Color = RGB(0, 0, 0) ' Rev1.34
+            xlSheet5.Range("E12:E31").Value = ""
+            xlSheet5.Range("E12:E31").Font.Color = RGB(0, 0, 0) ' Rev1.34
 
-            shapes1 = xlSheet2.Shapes
+            shapes1 = xlSheet5.Shapes
 
             For Each shape5 In shapes1
                 If Left(shape5.Name, 2) <> "Pi" Then shape5.Delete()
