@@ -352,9 +352,9 @@ Partial Public Class Ribbon1
         Dim gWk As Double
         Dim bWk As Double
         Dim lnWk As Integer
-        Dim Temp(255) As Double
-        Dim Tempi As Double
-        Dim NoTemp As Integer
+        Dim dDist(255) As Double
+        Dim dMinDist As Double
+        Dim iNearest As Integer
 
         Try
             For ix = 1 To 255
@@ -362,29 +362,29 @@ Partial Public Class Ribbon1
                 gWk = Gdxf(ix) - iGreen
                 bWk = Bdxf(ix) - iBlue
                 ' Example: input (255,0,0) against entry (200,0,0) gives a distance of 55.
-                Temp(ix) = Math.Sqrt((rWk ^ 2 + gWk ^ 2 + bWk ^ 2))
+                dDist(ix) = Math.Sqrt((rWk ^ 2 + gWk ^ 2 + bWk ^ 2))
             Next ix
 
-            NoTemp = 0
+            iNearest = 0
             ' Starts above the largest possible distance, sqrt(3*255^2) ≈ 441.7, so the first
             ' entry always replaces it when the tables hold values 0-255.
-            Tempi = Math.Sqrt(3 * 255 ^ 2) + 100
+            dMinDist = Math.Sqrt(3 * 255 ^ 2) + 100
             For ix = 1 To 255
                 ' With >=, a tie goes to the higher colour number.
-                If Tempi >= Temp(ix) Then
-                    Tempi = Temp(ix)
-                    NoTemp = ix
+                If dMinDist >= dDist(ix) Then
+                    dMinDist = dDist(ix)
+                    iNearest = ix
                 End If
             Next ix
 
-            If NoTemp = 0 Then
+            If iNearest = 0 Then
                 MessageBox.Show("DXFファイルで使用する色番号が定まりません。")
                 iErr = iErr + 1
                 Exit Sub
             Else
                 ' Pads to width six. For example, 7 becomes "     7" and 255 becomes "   255".
-                ' Only lengths 1-3 can occur, since NoTemp is at most 255.
-                SColorWk = Trim(Str(NoTemp))
+                ' Only lengths 1-3 can occur, since iNearest is at most 255.
+                SColorWk = Trim(Str(iNearest))
                 lnWk = Len(SColorWk)
                 If lnWk = 1 Then
                     SColorWk = "     " & SColorWk
