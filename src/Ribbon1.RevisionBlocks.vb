@@ -10,13 +10,13 @@ Partial Public Class Ribbon1
         Dim ss(), sgr() As String
         Dim ss2(), sgr2() As String
 
-        Dim sLstOfName() As String
+        Dim sOldHandle() As String
 
         Dim iFlg As Integer
 
         Dim ii As Integer
         Dim j As Integer, iTmp As Integer
-        Dim iTtl_Block1, iMode1 As Integer
+        Dim nOldBlk, nNewBlk As Integer
 
         Dim iBStart, iBEnd As Integer
         Dim iNofGap As Integer
@@ -28,7 +28,7 @@ Partial Public Class Ribbon1
         Dim ibuf1 As Integer
         Dim iNdigCVal As Integer
 
-        Dim sLstOfName2() As String
+        Dim sOldName() As String
 
         Dim ibpVP() As Integer
         Dim iNofVP() As Integer
@@ -44,8 +44,8 @@ Partial Public Class Ribbon1
         Dim iLay(), iColor() As Integer
         Dim iNofSet_CW() As Integer, iBYC As Integer
 
-        Dim sLstOfNameA1() As String
-        Dim iLstOfNewB() As String
+        Dim sNewHandle() As String
+        Dim sNewName() As String
 
         '** so far preparing for max ******
         iMaxGrp = 10000
@@ -59,7 +59,7 @@ Partial Public Class Ribbon1
         ReDim iStartS(iNofMaxAGrp), iaBEndPnt(iNofMaxAGrp), ibpVP(iNofMaxAGrp), iNofVP(iNofMaxAGrp)
 
         ReDim iStartP(iNofMax), iEndP(iNofMax), iNofSet_CW(iNofMax)
-        ReDim sLstOfNameA1(iNofMaxAGrp), sLstOfName(iNofMax), iLstOfNewB(iNofMaxAGrp), sLstOfName2(iNofMax)
+        ReDim sNewHandle(iNofMaxAGrp), sOldHandle(iNofMax), sNewName(iNofMaxAGrp), sOldName(iNofMax)
 
         iNofGap = 100
         ReDim iLay(iNofGap), iColor(iNofGap)
@@ -108,7 +108,7 @@ Partial Public Class Ribbon1
             If ss(iTtl_End) = "  0" And sgr(iTtl_End) = "ENDSEC" Then Exit Do
         Loop
 
-        iMode1 = 0
+        nNewBlk = 0
         iTmp = 1
         ' Splits the buffered section into blocks. Each block runs from the pair after the
         ' previous block's end up to the pair before the next BLOCK record or the final ENDSEC,
@@ -122,26 +122,26 @@ Partial Public Class Ribbon1
             Next
 
             '** so far preparing for max ******
-            iMode1 = iMode1 + 1
-            If iMode1 > iNofMaxAGrp Then
+            nNewBlk = nNewBlk + 1
+            If nNewBlk > iNofMaxAGrp Then
                 iNofMaxAGrp = iNofMaxAGrp + 100
-                ReDim Preserve iStartS(iNofMaxAGrp), iaBEndPnt(iNofMaxAGrp), sLstOfNameA1(iNofMaxAGrp)
-                ReDim Preserve ibpVP(iNofMaxAGrp), iNofVP(iNofMaxAGrp), iLstOfNewB(iNofMaxAGrp)
+                ReDim Preserve iStartS(iNofMaxAGrp), iaBEndPnt(iNofMaxAGrp), sNewHandle(iNofMaxAGrp)
+                ReDim Preserve ibpVP(iNofMaxAGrp), iNofVP(iNofMaxAGrp), sNewName(iNofMaxAGrp)
             End If
 
-            iStartS(iMode1) = iTmp
-            iaBEndPnt(iMode1) = iEndPnt
+            iStartS(nNewBlk) = iTmp
+            iaBEndPnt(nNewBlk) = iEndPnt
             iTmp = iEndPnt + 1
         Loop Until iTmp >= iTtl_End
 
         ' The handle kept is the last group 5 before the first group 2. Group 2 is the block name,
         ' and the scan stops there.
-        For i = 1 To iMode1
+        For i = 1 To nNewBlk
             For j = iStartS(i) To iaBEndPnt(i)
                 If ss(j) = "  5" Then
-                    sLstOfNameA1(i) = sgr(j)
+                    sNewHandle(i) = sgr(j)
                 ElseIf ss(j) = "  2" Then
-                    iLstOfNewB(i) = sgr(j)
+                    sNewName(i) = sgr(j)
                     Exit For
                 End If
             Next
@@ -169,7 +169,7 @@ Partial Public Class Ribbon1
 
         Loop
 
-        iTtl_Block1 = 0
+        nOldBlk = 0
         iTmp = 1
         Do
             For i = iTmp + 1 To iTtl_End
@@ -180,43 +180,43 @@ Partial Public Class Ribbon1
             Next
 
             '** so far preparing for max ******
-            iTtl_Block1 = iTtl_Block1 + 1
-            If iTtl_Block1 > iNofMax Then
+            nOldBlk = nOldBlk + 1
+            If nOldBlk > iNofMax Then
                 iNofMax = iNofMax + 100
                 ReDim Preserve iStartP(iNofMax), iEndP(iNofMax)
-                ReDim Preserve sLstOfName(iNofMax), iNofSet_CW(iNofMax)
-                ReDim Preserve sLstOfName2(iNofMax), ConVDNam(2, iNofMax)
+                ReDim Preserve sOldHandle(iNofMax), iNofSet_CW(iNofMax)
+                ReDim Preserve sOldName(iNofMax), ConVDNam(2, iNofMax)
             End If
 
-            iStartP(iTtl_Block1) = iTmp
-            iEndP(iTtl_Block1) = iEndPnt
+            iStartP(nOldBlk) = iTmp
+            iEndP(nOldBlk) = iEndPnt
             iTmp = iEndPnt + 1
 
         Loop Until iTmp >= iTtl_End
 
-        For i = 1 To iTtl_Block1
+        For i = 1 To nOldBlk
             For j = iStartP(i) To iEndP(i)
                 If ss2(j) = "  5" Then
-                    sLstOfName(i) = sgr2(j)
+                    sOldHandle(i) = sgr2(j)
                 ElseIf ss2(j) = "  2" Then
-                    sLstOfName2(i) = sgr2(j)
+                    sOldName(i) = sgr2(j)
                     Exit For
                 End If
             Next
         Next
         ' Number of blocks found in the old file.
-        onBlk_Rev = iTtl_Block1
+        onBlk_Rev = nOldBlk
 
         ' For old blocks whose name contains "*D", the old name goes in ConVDNam(2, ii) and the
         ' new-file name with the same handle goes in ConVDNam(1, ii). Both stay empty otherwise.
-        For ii = 1 To iTtl_Block1
+        For ii = 1 To nOldBlk
             ConVDNam(1, ii) = ""
             ConVDNam(2, ii) = ""
-            If InStr(sLstOfName2(ii), "*D") <> 0 Then   '*--> *D
-                ConVDNam(2, ii) = sLstOfName2(ii)
-                For k = 1 To iMode1
-                    If sLstOfNameA1(k) = sLstOfName(ii) Then
-                        ConVDNam(1, ii) = iLstOfNewB(k)
+            If InStr(sOldName(ii), "*D") <> 0 Then   '*--> *D
+                ConVDNam(2, ii) = sOldName(ii)
+                For k = 1 To nNewBlk
+                    If sNewHandle(k) = sOldHandle(ii) Then
+                        ConVDNam(1, ii) = sNewName(k)
                         Exit For
                     End If
                 Next
@@ -224,12 +224,12 @@ Partial Public Class Ribbon1
         Next
 
         ' After the following loop, ibpVP(k) is 0 only for new blocks whose handle also exists in
-        ' the old file. The loop at 448 writes new blocks whose entry is 1, tagged _ADD.
-        ClaI1(ibpVP, iMode1, 1)
+        ' the old file. The last loop over the new blocks writes those whose entry is 1, tagged _ADD.
+        ClaI1(ibpVP, nNewBlk, 1)
 
-        For k = 1 To iMode1
-            For l = 1 To iTtl_Block1
-                If sLstOfNameA1(k) = sLstOfName(l) Then
+        For k = 1 To nNewBlk
+            For l = 1 To nOldBlk
+                If sNewHandle(k) = sOldHandle(l) Then
                     ibpVP(k) = 0
                     Exit For
                 End If
@@ -238,11 +238,11 @@ Partial Public Class Ribbon1
 
         ' After the following loop, old blocks whose handle exists in the new file are reset to 0.
         ' The rest keep -1.
-        ClaI1(iNofSet_CW, iTtl_Block1, -1)
+        ClaI1(iNofSet_CW, nOldBlk, -1)
 
-        For l = 1 To iTtl_Block1                        'iTtl_Block1 save NofOBjLst..since modify NofSS
-            For k = 1 To iMode1                        'iMode save NofSS
-                If sLstOfName(l) = sLstOfNameA1(k) Then
+        For l = 1 To nOldBlk
+            For k = 1 To nNewBlk
+                If sOldHandle(l) = sNewHandle(k) Then
                     iNofSet_CW(l) = 0
                     Exit For
                 End If
@@ -252,7 +252,7 @@ Partial Public Class Ribbon1
         ' iNofVP marks 0 for no starred name, 1 for a name containing "*" and 2 for one containing
         ' "*D". The second scan overrides the first. Only the block name, the first group 2 in the
         ' range, counts; a group 2 of an entity inside the block does not.
-        For k = 1 To iMode1
+        For k = 1 To nNewBlk
             iTmp = iStartS(k)
             iEndPnt = iaBEndPnt(k)
             iNofVP(k) = 0
@@ -275,7 +275,7 @@ Partial Public Class Ribbon1
 
 
         ' Starred blocks other than *D are copied unchanged.
-        For k = 1 To iMode1
+        For k = 1 To nNewBlk
             If iNofVP(k) = 1 Then
                 iTmp = iStartS(k)
                 iEndPnt = iaBEndPnt(k)
@@ -287,7 +287,7 @@ Partial Public Class Ribbon1
         Next
 
 
-        For k = 1 To iMode1
+        For k = 1 To nNewBlk
             If iNofVP(k) = 2 Then
                 iTmp = iStartS(k)
                 iEndPnt = iaBEndPnt(k)
@@ -352,13 +352,13 @@ Partial Public Class Ribbon1
             End If
         Next
 
-        For k = 1 To iMode1
+        For k = 1 To nNewBlk
             If iNofVP(k) = 0 AndAlso ibpVP(k) = 0 Then
                 iTmp = iStartS(k)
                 iEndPnt = iaBEndPnt(k)
 
-                For l = 1 To iTtl_Block1                        'iTtl_Block1 save NofOBjLst..since modify NofSS
-                    If sLstOfNameA1(k) = sLstOfName(l) Then Exit For
+                For l = 1 To nOldBlk
+                    If sNewHandle(k) = sOldHandle(l) Then Exit For
                 Next
 
                 iFlg = 0
@@ -469,7 +469,7 @@ Partial Public Class Ribbon1
 
         Next
 
-        For k = 1 To iMode1
+        For k = 1 To nNewBlk
             If iNofVP(k) = 0 AndAlso ibpVP(k) = 1 Then
                 iTmp = iStartS(k)
                 iEndPnt = iaBEndPnt(k)
@@ -488,10 +488,10 @@ Partial Public Class Ribbon1
         '***
         ' Appending the DEL under ent least
 
-        For l = 1 To iTtl_Block1
+        For l = 1 To nOldBlk
             ' Old blocks still marked -1 have a handle that no new block uses, and unless their
             ' own name is starred they are written back tagged _DEL.
-            If InStr(sLstOfName2(l), "*") = 0 AndAlso iNofSet_CW(l) = -1 Then
+            If InStr(sOldName(l), "*") = 0 AndAlso iNofSet_CW(l) = -1 Then
                 iTmp = iStartP(l)
                 iEndPnt = iEndP(l)
                 For i = iTmp To iEndPnt
