@@ -10,14 +10,12 @@ Partial Public Class Ribbon1
     ''' </summary>
     Private Sub CompBlk8_Inp() ' V 1.42C
 
-        Dim i, j, ii, jj As Integer
+        Dim i, j, jj As Integer
         Dim i8, j8, jjj As Integer
         Dim imax As Integer = 10000
         Dim jmax As Integer = 10000
         Dim Tbl1(imax) As String
         Dim Tbl2(imax) As String
-
-        Dim Jmp As Boolean
 
         Dim Buff8(jmax) As Integer
         Dim Buffb(jmax) As Integer
@@ -29,7 +27,7 @@ Partial Public Class Ribbon1
         Dim jmax8 As Integer = 100
         Dim ipt(100) As Integer
         Dim i8jmp(100) As Integer
-        Dim jj8sum, j8sum As Integer
+        Dim j8sum As Integer
         Dim io As System.IO.StreamReader = _
             New System.IO.StreamReader(sWPath)
         Dim ioN As System.IO.StreamWriter = _
@@ -228,7 +226,7 @@ Partial Public Class Ribbon1
     ''' </summary>
     Private Sub CompEnt8_Inp() ' Rev 1.42
 
-        Dim i, j, ii, jj As Integer
+        Dim i, j, jj As Integer
         Dim j8, jjj As Integer
         Dim i8flg, i62 As Integer
         Dim imax As Integer = 200000

@@ -151,9 +151,7 @@ Rev_Result:
         Dim FileS As StreamReader
         Dim FileO As StreamReader
 
-        Dim BufS1, BufS2 As String
         Dim BufO1, BufO2 As String
-        Dim iLevel As Integer
 
         FileS = New StreamReader(sPath)
         FileO = New StreamReader(sOldPath)
@@ -237,9 +235,7 @@ comp_Exit:
         Dim FileS As StreamReader
         Dim FileO As StreamReader
 
-        Dim BufS1, BufS2 As String
         Dim BufO1, BufO2 As String
-        Dim iLevel As Integer
 
         ' Same comparison as CompA8_Rev, but both files are decoded as Shift_JIS instead of the
         ' StreamReader default.
@@ -324,7 +320,6 @@ comp_Exit:
         Dim FileT As StreamWriter
 
         Dim iDims As Integer
-        Dim sFlg As String
 
         FileS = New StreamReader(sPath)
         FileT = New StreamWriter(sHedPath, False)

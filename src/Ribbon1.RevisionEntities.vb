@@ -403,7 +403,6 @@ NoCheck:
 
     Private Sub CompFile_Rev(ByVal iRow)
         Dim iDx As Integer
-        Dim MainWb As Excel.Workbook
         Dim MainWs As Excel.Worksheet
         Dim Buff1 As String
         Dim Buff2 As String

@@ -9,7 +9,7 @@ Partial Public Class Ribbon1
 
     Private Sub ButtonReset_Click(sender As System.Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles ButtonReset.Click
         Dim oSheet As Excel.Worksheet
-        Dim oRange, oRange1 As Excel.Range
+        Dim oRange As Excel.Range
         Dim cwsPic, cwsPic1 As Excel.Shapes
 
         Dim mWsh As Excel.Worksheet
@@ -509,10 +509,7 @@ Partial Public Class Ribbon1
 
     End Sub
     Private Sub ButtonAct_Click(sender As System.Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles ButtonAct.Click
-        Dim oSheet As Excel.Worksheet
-
         Globals.Sheet11.Select()
-        oSheet = Globals.ThisWorkbook.Application.ActiveSheet
 
     End Sub
 
