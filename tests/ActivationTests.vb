@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>Job 9: Actの実行 and the activation sheet's own controls. The file written is never decoded.</summary>
+''' <summary>Actの実行 and the activation sheet's own controls. The file written is never decoded.</summary>
 Public Class ActivationTests
     Private Shared ReadOnly Cells As String() = {"J1", "J3", "J4", "J6", "J7", "L6", "L7"}
 

@@ -1,4 +1,4 @@
-''' <summary>Job 10: the licence check stops the DXF jobs; a passing licence file is never made.</summary>
+''' <summary>The licence check stops the DXF jobs; a passing licence file is never made.</summary>
 Public Class LicenceTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports Microsoft.Office.Tools.Excel
 
-''' <summary>Jobs 6 to 8: the reset, file and colour buttons, answering their real dialogs.</summary>
+''' <summary>The reset, file and colour buttons, answering their real dialogs.</summary>
 Public Class SheetToolTests
     Private Const SelectSheet As String = " [画層変換]、[材料出力]、[修正箇所]、[延長距離]または[寸法上書]シートを選択して下さい。 "
 
