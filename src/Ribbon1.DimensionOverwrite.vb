@@ -17,16 +17,16 @@ Partial Public Class Ribbon1
         Dim Tbl1(imax) As String
         Dim Tbl2(imax) As String
 
-        Dim Buff8(jmax) As Integer
-        Dim Buffb(jmax) As Integer
+        Dim iStartRow(jmax) As Integer
+        Dim iEndRow(jmax) As Integer
         Dim j8flg(jmax) As Integer
 
         Dim DimStFlg As Integer
 
         Dim iLine As Integer
         Dim jmax8 As Integer = 100
-        Dim ipt(100) As Integer
-        Dim i8jmp(100) As Integer
+        Dim iLtype(100) As Integer
+        Dim iColor(100) As Integer
         Dim j8sum As Integer
         Dim io As System.IO.StreamReader = _
             New System.IO.StreamReader(sWPath)
@@ -118,20 +118,20 @@ Partial Public Class Ribbon1
 
             If iLine > jmax Then
                 jmax = jmax + 100
-                ReDim Preserve Buff8(jmax)
-                ReDim Preserve Buffb(jmax)
+                ReDim Preserve iStartRow(jmax)
+                ReDim Preserve iEndRow(jmax)
                 ReDim Preserve j8flg(jmax)
             End If
-            Buff8(iLine) = j
-            Buffb(iLine) = j8
+            iStartRow(iLine) = j
+            iEndRow(iLine) = j8
             j = j8 + 1
         Loop Until j >= i
 
         'j8flgチェック
         For jjj = 1 To iLine
 
-            j = Buff8(jjj)
-            j8 = Buffb(jjj)
+            j = iStartRow(jjj)
+            j8 = iEndRow(jjj)
 
             j8flg(jjj) = 0
 
@@ -149,26 +149,26 @@ Partial Public Class Ribbon1
         Next jjj
 
         For jjj = 1 To iLine
-            j = Buff8(jjj)
-            j8 = Buffb(jjj)
+            j = iStartRow(jjj)
+            j8 = iEndRow(jjj)
             If j8flg(jjj) = 1 Then
                 i8 = 0
-                ' Each layer code starts a new entity slot; ipt and i8jmp record whether that
+                ' Each layer code starts a new entity slot; iLtype and iColor record whether that
                 ' entity already has a linetype or a colour, so missing pairs can be added later.
                 For jj = j To j8
                     If Tbl1(jj) = "  8" Then
                         i8 = i8 + 1
                         If i8 > jmax8 Then
                             jmax8 = jmax8 + 10
-                            ReDim Preserve ipt(jmax8)
-                            ReDim Preserve i8jmp(jmax8)
+                            ReDim Preserve iLtype(jmax8)
+                            ReDim Preserve iColor(jmax8)
                         End If
-                        ipt(i8) = 0
-                        i8jmp(i8) = 0
+                        iLtype(i8) = 0
+                        iColor(i8) = 0
                     ElseIf Tbl1(jj) = "  6" Then
-                        ipt(i8) = 1
+                        iLtype(i8) = 1
                     ElseIf Tbl1(jj) = " 62" Then
-                        i8jmp(i8) = 1
+                        iColor(i8) = 1
                     End If
                 Next
                 j8sum = i8
@@ -191,8 +191,8 @@ Partial Public Class Ribbon1
                         ' linetype and colour pairs.
                         If i8 = 1 Or i8 = j8sum Then
                         Else
-                            If ipt(i8) = 0 Then ioN.WriteLine("  6" & vbCrLf & "ByBlock")
-                            If i8jmp(i8) = 0 Then ioN.WriteLine(" 62" & vbCrLf & "     0")
+                            If iLtype(i8) = 0 Then ioN.WriteLine("  6" & vbCrLf & "ByBlock")
+                            If iColor(i8) = 0 Then ioN.WriteLine(" 62" & vbCrLf & "     0")
                         End If
                     End If
                 Next
@@ -233,8 +233,8 @@ Partial Public Class Ribbon1
         Dim jmax As Integer = 10000
         Dim Tbl1(imax) As String
         Dim Tbl2(imax) As String
-        Dim Buff8(jmax) As Integer
-        Dim Buffb(jmax) As Integer
+        Dim iStartRow(jmax) As Integer
+        Dim iEndRow(jmax) As Integer
         Dim iLine As Integer
         Dim io As System.IO.StreamReader = _
                 New System.IO.StreamReader(sWPath)
@@ -280,18 +280,18 @@ Partial Public Class Ribbon1
 
             If iLine > jmax Then
                 jmax = jmax + 1000
-                ReDim Preserve Buff8(jmax)
-                ReDim Preserve Buffb(jmax)
+                ReDim Preserve iStartRow(jmax)
+                ReDim Preserve iEndRow(jmax)
             End If
-            Buff8(iLine) = j
-            Buffb(iLine) = j8
+            iStartRow(iLine) = j
+            iEndRow(iLine) = j8
             j = j8 + 1
         Loop Until j >= i
 
         For jjj = 1 To iLine
 
-            j = Buff8(jjj)
-            j8 = Buffb(jjj)
+            j = iStartRow(jjj)
+            j8 = iEndRow(jjj)
 
             If (Tbl1(j) = "  0") And (Tbl2(j) = "DIMENSION") Then
                 i8flg = 0

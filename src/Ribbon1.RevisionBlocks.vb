@@ -41,7 +41,7 @@ Partial Public Class Ribbon1
         Dim iStartP() As Integer, iEndP() As Integer
 
         Dim iMaxGrp, iMaxGrp2 As Integer
-        Dim iLay(), iColor() As Integer
+        Dim iLtype(), iColor() As Integer
         Dim iNofSet_CW() As Integer, iBYC As Integer
 
         Dim sNewHandle() As String
@@ -62,7 +62,7 @@ Partial Public Class Ribbon1
         ReDim sNewHandle(iNofMaxAGrp), sOldHandle(iNofMax), sNewName(iNofMaxAGrp), sOldName(iNofMax)
 
         iNofGap = 100
-        ReDim iLay(iNofGap), iColor(iNofGap)
+        ReDim iLtype(iNofGap), iColor(iNofGap)
 
 
         Dim sr1, sr2 As StreamReader
@@ -297,14 +297,14 @@ Partial Public Class Ribbon1
                         iBYC = iBYC + 1
                         If iBYC > iNofGap Then
                             iNofGap = iNofGap + 10
-                            ReDim Preserve iLay(iNofGap), iColor(iNofGap)
+                            ReDim Preserve iLtype(iNofGap), iColor(iNofGap)
                         End If
-                        iLay(iBYC) = 0
+                        iLtype(iBYC) = 0
                         iColor(iBYC) = 0
                     ElseIf ss(i) = "  6" Then
                         ' A 6 or 62 pair seen before any group 8 is recorded at index 0, which the
                         ' writing loop never reads.
-                        iLay(iBYC) = 1
+                        iLtype(iBYC) = 1
                     ElseIf ss(i) = " 62" Then
                         iColor(iBYC) = 1
                     End If
@@ -336,7 +336,7 @@ Partial Public Class Ribbon1
                         ' and 62 pairs.
                         If iBYC = 1 Or iBYC = iBuf Then
                         Else
-                            If iLay(iBYC) = 0 Then
+                            If iLtype(iBYC) = 0 Then
                                 ' Writing code and value joined by vbCrLf still emits them as two
                                 ' lines, keeping the file in code/value pairs.
                                 sw1.WriteLine("  6" + vbCrLf + "ByBlock")
@@ -406,12 +406,12 @@ Partial Public Class Ribbon1
                             iBYC = iBYC + 1
                             If iBYC > iNofGap Then
                                 iNofGap = iNofGap + 10
-                                ReDim Preserve iLay(iNofGap), iColor(iNofGap)
+                                ReDim Preserve iLtype(iNofGap), iColor(iNofGap)
                             End If
-                            iLay(iBYC) = 0
+                            iLtype(iBYC) = 0
                             iColor(iBYC) = 0
                         ElseIf ss(i) = "  6" Then
-                            iLay(iBYC) = 1
+                            iLtype(iBYC) = 1
                         ElseIf ss(i) = " 62" Then
                             iColor(iBYC) = 1
                         End If
@@ -438,7 +438,7 @@ Partial Public Class Ribbon1
                             iBYC = iBYC + 1
                             If iBYC = 1 Or iBYC = iBuf Then
                             Else
-                                If iLay(iBYC) = 0 Then
+                                If iLtype(iBYC) = 0 Then
                                     sw1.WriteLine("  6" + vbCrLf + "ByBlock")
                                 End If
 

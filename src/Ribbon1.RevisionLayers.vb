@@ -26,12 +26,12 @@ Partial Public Class Ribbon1
         Dim LayCnt As Integer = 200
         ReDim JLa(LayCnt), JLe(LayCnt), KLa(LayCnt)
         ReDim k_Move(LayCnt)
-        Dim g_Buff(LayCnt) As String
+        Dim sNewLayName(LayCnt) As String
         Dim BLA1M As Integer = 2000
         Dim BLA1(BLA1M) As String, BLA2(BLA1M) As String
         Dim BLayCnt As Integer = 200
         Dim BLa(BLayCnt) As Integer, BLe(BLayCnt) As Integer
-        Dim k_Buff(BLayCnt) As String
+        Dim sOldLayName(BLayCnt) As String
         Dim BLay As Integer
 
         Dim Flg As Boolean = False
@@ -94,7 +94,7 @@ Partial Public Class Ribbon1
             jj = jj + 1
             If jj > LayCnt Then
                 LayCnt = LayCnt + 20
-                ReDim Preserve JLa(LayCnt), JLe(LayCnt), g_Buff(LayCnt), KLa(LayCnt)
+                ReDim Preserve JLa(LayCnt), JLe(LayCnt), sNewLayName(LayCnt), KLa(LayCnt)
             End If
             JLa(jj) = gg
             JLe(jj) = hh
@@ -109,7 +109,7 @@ Partial Public Class Ribbon1
                 ' The group-2 value, the layer name, is the key used to pair target and source
                 ' records below; handles differ between separately saved drawings.
                 If LAA1(i) = "  2" Then
-                    g_Buff(ii) = LAA2(i)
+                    sNewLayName(ii) = LAA2(i)
                     Exit For
                 End If
             Next i
@@ -154,7 +154,7 @@ Partial Public Class Ribbon1
             BLay = BLay + 1
             If BLay > BLayCnt Then
                 BLayCnt = BLayCnt + 20
-                ReDim Preserve BLa(BLayCnt), BLe(BLayCnt), k_Buff(BLayCnt), k_Move(BLayCnt)
+                ReDim Preserve BLa(BLayCnt), BLe(BLayCnt), sOldLayName(BLayCnt), k_Move(BLayCnt)
             End If
             BLa(BLay) = gg
             BLe(BLay) = hh
@@ -167,7 +167,7 @@ Partial Public Class Ribbon1
         For ii = 1 To BLay
             For i = BLa(ii) To BLe(ii)
                 If BLA1(i) = "  2" Then
-                    k_Buff(ii) = BLA2(i)
+                    sOldLayName(ii) = BLA2(i)
                     Exit For
                 End If
             Next i
@@ -178,7 +178,7 @@ Partial Public Class Ribbon1
         ClaI1(KLa, jj, 1)
         For ii = 1 To jj
             For m = 1 To BLay
-                If g_Buff(ii) = k_Buff(m) Then '比較元と対象ファイルのレイヤー名が一致したとき
+                If sNewLayName(ii) = sOldLayName(m) Then '比較元と対象ファイルのレイヤー名が一致したとき
                     KLa(ii) = 0
                     Exit For
                 End If
@@ -189,7 +189,7 @@ Partial Public Class Ribbon1
         ClaI1(k_Move, BLay, -1)
         For m = 1 To BLay
             For ii = 1 To jj
-                If k_Buff(m) = g_Buff(ii) Then '比較元と対象ファイルのレイヤー名が一致したとき
+                If sOldLayName(m) = sNewLayName(ii) Then '比較元と対象ファイルのレイヤー名が一致したとき
                     k_Move(m) = 0
                     Exit For
                 End If
@@ -206,7 +206,7 @@ Partial Public Class Ribbon1
                 For m = 1 To BLay
                     ' KLa(ii) is 0 only after a match was found above, so this loop always stops
                     ' with m within 1 to BLay.
-                    If g_Buff(ii) = k_Buff(m) Then
+                    If sNewLayName(ii) = sOldLayName(m) Then
                         Exit For
                     End If
                 Next m
