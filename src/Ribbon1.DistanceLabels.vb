@@ -82,10 +82,10 @@ Partial Public Class Ribbon1
         View_line = 0
 
         LineR = ""
-        Dim Line7 As String = ""
-        Dim Line8 As String = ""
+        Dim LineUnused As String = ""
+        Dim LineX As String = ""
         Dim LineT As String = ""
-        Dim LineD As String = ""
+        Dim LineY As String = ""
         Dim LineL As String = ""
 
         ' Zero means use this drawing's TEXTSIZE. The field keeps the sheet's value, so each file
@@ -96,7 +96,7 @@ Partial Public Class Ribbon1
         End If
 
         ' Only LineT, the label height, is kept from this call.
-        Call ConvertStringD(HtdNow, 1.0, LineT, Line7)
+        Call ConvertStringD(HtdNow, 1.0, LineT, LineUnused)
 
         ' DXF is read as pairs of lines, code then value. Codes are compared as right-aligned
         ' three-character strings, so "  2" must match exactly. The file must contain an ENTITIES
@@ -213,7 +213,7 @@ Partial Public Class Ribbon1
                     ' midpoint (1.5, 2).
                     suu2 = Math.Sqrt((((Gx(2)) - (Gx(1))) ^ 2) + (((Gy(2)) - (Gy(1))) ^ 2)) * DIMLFAC
 
-                    Call ConvertStringD((Gx(1) + Gx(2)) / 2.0, (Gy(1) + Gy(2)) / 2.0, Line8, LineD)
+                    Call ConvertStringD((Gx(1) + Gx(2)) / 2.0, (Gy(1) + Gy(2)) / 2.0, LineX, LineY)
 
                     srcFileWriter.WriteLine("  0" & vbCrLf & "TEXT")
                     srcFileWriter.WriteLine("  5" & vbCrLf & Hex(HANDSEED))
@@ -223,8 +223,8 @@ Partial Public Class Ribbon1
                     srcFileWriter.WriteLine("100" & vbCrLf & "AcDbText")
                     ' Colour 256 is BYLAYER.
                     srcFileWriter.WriteLine(" 62" & vbCrLf & "  256")
-                    srcFileWriter.WriteLine(" 10" & vbCrLf & Line8)
-                    srcFileWriter.WriteLine(" 20" & vbCrLf & LineD)
+                    srcFileWriter.WriteLine(" 10" & vbCrLf & LineX)
+                    srcFileWriter.WriteLine(" 20" & vbCrLf & LineY)
                     srcFileWriter.WriteLine(" 30" & vbCrLf & "0.0")
                     srcFileWriter.WriteLine(" 40" & vbCrLf & LineT)
                     srcFileWriter.WriteLine("  1" & vbCrLf & Trim(Str(View_line)))
@@ -292,7 +292,7 @@ Partial Public Class Ribbon1
                     txX = Gx(1) + suu1 * Math.Cos(TH)
                     txY = Gy(1) + suu1 * Math.Sin(TH)
 
-                    Call ConvertStringD(txX, txY, Line8, LineD)
+                    Call ConvertStringD(txX, txY, LineX, LineY)
 
                     srcFileWriter.WriteLine("  0" & vbCrLf & "TEXT")
                     srcFileWriter.WriteLine("  5" & vbCrLf & Hex(HANDSEED))
@@ -301,8 +301,8 @@ Partial Public Class Ribbon1
                     srcFileWriter.WriteLine(LineL)
                     srcFileWriter.WriteLine("100" & vbCrLf & "AcDbText")
                     srcFileWriter.WriteLine(" 62" & vbCrLf & "  256")
-                    srcFileWriter.WriteLine(" 10" & vbCrLf & Line8)
-                    srcFileWriter.WriteLine(" 20" & vbCrLf & LineD)
+                    srcFileWriter.WriteLine(" 10" & vbCrLf & LineX)
+                    srcFileWriter.WriteLine(" 20" & vbCrLf & LineY)
                     srcFileWriter.WriteLine(" 30" & vbCrLf & "0.0")
                     srcFileWriter.WriteLine(" 40" & vbCrLf & LineT)
                     srcFileWriter.WriteLine("  1" & vbCrLf & Trim(Str(View_line)))
@@ -372,7 +372,7 @@ Partial Public Class Ribbon1
                         HANDSEED = HANDSEED + 1
                         suu2 = Math.Sqrt(((Gx(j1 + 1) - Gx(j1)) ^ 2 + (Gy(j1 + 1) - Gy(j1)) ^ 2)) * DIMLFAC
 
-                        Call ConvertStringD((Gx(j1) + Gx(j1 + 1)) / 2.0, (Gy(j1) + Gy(j1 + 1)) / 2.0, Line8, LineD)
+                        Call ConvertStringD((Gx(j1) + Gx(j1 + 1)) / 2.0, (Gy(j1) + Gy(j1 + 1)) / 2.0, LineX, LineY)
 
                         srcFileWriter.WriteLine("  0" & vbCrLf & "TEXT")
                         srcFileWriter.WriteLine("  5" & vbCrLf & Hex(HANDSEED))
@@ -381,8 +381,8 @@ Partial Public Class Ribbon1
                         srcFileWriter.WriteLine(LineL)
                         srcFileWriter.WriteLine("100" & vbCrLf & "AcDbText")
                         srcFileWriter.WriteLine(" 62" & vbCrLf & "  256")
-                        srcFileWriter.WriteLine(" 10" & vbCrLf & Line8)
-                        srcFileWriter.WriteLine(" 20" & vbCrLf & LineD)
+                        srcFileWriter.WriteLine(" 10" & vbCrLf & LineX)
+                        srcFileWriter.WriteLine(" 20" & vbCrLf & LineY)
                         srcFileWriter.WriteLine(" 30" & vbCrLf & "0.0")
                         srcFileWriter.WriteLine(" 40" & vbCrLf & LineT)
                         srcFileWriter.WriteLine("  1" & vbCrLf & Trim(Str(View_line)))
